@@ -123,4 +123,18 @@ namespace vbXML
         XMLDTD_PCDATA = 1,
         XMLDTD_CHILDNODE = 3
     }
+
+    /// <summary>
+    /// The request types and HTTP versions that XMLHTTPCall takes. Their values live in the
+    /// component's type library, which is not at hand, so no member is declared here.
+    /// </summary>
+    [Guid("41278F91-5494-444E-80D3-5EA54E1ACA4B")]
+    public enum HTTP_Request_Types
+    {
+    }
+
+    [Guid("30D16FDC-A853-478B-811C-1DE55C06DE8B")]
+    public enum HTTP_Versions
+    {
+    }
 }

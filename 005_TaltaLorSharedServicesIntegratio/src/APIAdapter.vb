@@ -215,6 +215,24 @@ Partial Public Class APIAdapter
 
     Dim m_ZagServerTimeDifference As TimeSpan = TimeSpan.MinValue
 
+    ReadOnly Property ZagServerTimeDifference() As TimeSpan Implements ISystemAdapter.ZagServerTimeDifference
+        Get
+            Return m_ZagServerTimeDifference
+        End Get
+    End Property
+
+    Private Sub getTime()
+        Try
+            Dim returnstring As String = GetSymbolData("", "0", "1", 0)
+            If returnstring = Nothing Then Exit Sub
+            serverTime = CalculateServerDateTime(returnstring.Split(Chr(13))(0).Split(","c)(1))
+            DiffTime = CInt(Math.Round((serverTime - Date.Now).TotalMinutes))
+            ServerTimeVisted = True
+        Catch ex As Exception
+            Logger.Instance.TraceData(TraceEventType.Critical, "getTime Exception:{0}", ex.ToString())
+        End Try
+    End Sub
+
     Function GetSymbolHistoricalData(ByVal Market As String, ByVal TickerSymbol As String, ByVal Period As String, ByVal barinterval As Integer) As Double() Implements ISystemAdapter.GetSymbolHistoricalData
         Dim datapond As Double()
         Try

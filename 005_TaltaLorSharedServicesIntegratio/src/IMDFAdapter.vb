@@ -61,5 +61,10 @@ Public Interface IMDFAdapter
     ''' </summary>
     Sub Authenticate()
 
+    ''' <summary>
+    ''' Closes the connection to the MDF server.
+    ''' </summary>
+    Sub Finalize()
+
 
 End Interface

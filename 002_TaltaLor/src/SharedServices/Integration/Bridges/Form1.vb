@@ -62,7 +62,7 @@ Public Class Form1
         TrayIcon.Text = "MDF Disconnected"
         Application.DoEvents()
     End Sub
-    Private Sub EVTEDORTerminate() Handles EVTEDORDataFeed.EVTEDORTerminate
+    Private Sub EVTEDORTerminate() Handles EVTEDORDataFeed.NSTTerminate
         Me.Close()
     End Sub
 
