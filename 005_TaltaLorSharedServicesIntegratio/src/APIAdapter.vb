@@ -1374,7 +1374,7 @@ Partial Public Class APIAdapter
         Dim lngStart As String = ""
         Try
             If historical_Rows.Length > 2 Then
-                Dim tmpFirstLine As String = CStr(0)
+                Dim tmpFirstLine As String = historical_Rows(0)
 
                 Dim tmpFirstLineColumns As String() = tmpFirstLine.Split(","c)
                 If tmpFirstLineColumns.Length > 1 Then
@@ -1467,7 +1467,7 @@ Partial Public Class APIAdapter
     End Function
 
     Private Sub CalculateClientServerTimeDifference(ByVal value As String)
-        If m_ZagServerTimeDifference < TimeSpan.MinValue Then
+        If m_ZagServerTimeDifference = TimeSpan.MinValue Then
             Dim cltTime As DateTime = Date.Now
             Dim ebTime As DateTime = CalculateServerDateTime(value)
             m_ZagServerTimeDifference = cltTime - ebTime
