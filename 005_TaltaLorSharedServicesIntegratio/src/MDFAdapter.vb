@@ -169,8 +169,8 @@ Public Class MDFAdapter
             Case "LOGIN"
                 Dim wasLoggedIn As Boolean = m_LoggedIn
                 m_LoggedIn = fields.Length > 1 AndAlso fields(1) = "OK"
-                m_LoginAnswer.Set()
                 If m_LoggedIn And Not wasLoggedIn Then RaiseEvent Connected()
+                m_LoginAnswer.Set()
             Case "QUOTE"
                 If fields.Length < 6 Then Exit Select
                 Dim culture As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
