@@ -146,7 +146,7 @@ Public Class Form1
                     listNode = xmlproviders.DocumentElement.Item("startup")
                     For i = 0 To listNode.ChildNodes.Count - 1
                         If listNode.ChildNodes(i).Name <> "administrator" Then
-                            Dim typeval As String = listNode.ChildNodes(i).Attributes.Item("key").Value
+                            Dim typeval As String = listNode.ChildNodes(i).Attributes("key").Value
                             If typeval = "eBServerURL" Then
                                 txteBServerIP.Text = listNode.ChildNodes(i).Attributes(1).Value
                             ElseIf typeval = "eBServerUser" Then
@@ -167,27 +167,27 @@ Public Class Form1
                                 ' Entries are read from the first child of replaytestsheets, not
                                 ' from the matched node, so "providers" must be that first child.
                                 For j = 0 To listNode.FirstChild.ChildNodes.Count - 1
-                                    Select Case listNode.FirstChild.ChildNodes(j).Attributes.Item("name").Value.ToUpper
+                                    Select Case listNode.FirstChild.ChildNodes(j).Attributes("name").Value.ToUpper
                                         Case "OrdersLogging".ToUpper
                                             ' Matching ignores case. Any value other than true or
                                             ' false leaves the check box unchanged.
-                                            If listNode.FirstChild.ChildNodes(j).Attributes.Item("value").Value.ToUpper = "True".ToUpper Then
+                                            If listNode.FirstChild.ChildNodes(j).Attributes("value").Value.ToUpper = "True".ToUpper Then
                                                 chcMDFMsgLogging.Checked = True
-                                            ElseIf listNode.FirstChild.ChildNodes(j).Attributes.Item("value").Value.ToUpper = "False".ToUpper Then
+                                            ElseIf listNode.FirstChild.ChildNodes(j).Attributes("value").Value.ToUpper = "False".ToUpper Then
                                                 chcMDFMsgLogging.Checked = False
                                             End If
                                             ' Each logging entry must contain
                                             ' providerlogging/logfile with a filename attribute. A
                                             ' missing node throws and skips the rest of Load
                                             ' through the outer catch.
-                                            lblMDFMsgLogFile.Text = listNode.FirstChild.ChildNodes(j).Item("providerlogging").Item("logfile").Attributes.Item("filename").Value
+                                            lblMDFMsgLogFile.Text = listNode.FirstChild.ChildNodes(j).Item("providerlogging").Item("logfile").Attributes("filename").Value
                                         Case "MarketDataLogging".ToUpper
-                                            If listNode.FirstChild.ChildNodes(j).Attributes.Item("value").Value.ToUpper = "True".ToUpper Then
+                                            If listNode.FirstChild.ChildNodes(j).Attributes("value").Value.ToUpper = "True".ToUpper Then
                                                 chcMDFDataLogging.Checked = True
-                                            ElseIf listNode.FirstChild.ChildNodes(j).Attributes.Item("value").Value.ToUpper = "False".ToUpper Then
+                                            ElseIf listNode.FirstChild.ChildNodes(j).Attributes("value").Value.ToUpper = "False".ToUpper Then
                                                 chcMDFDataLogging.Checked = False
                                             End If
-                                            lblMDFDataLogFile.Text = listNode.FirstChild.ChildNodes(j).Item("providerlogging").Item("logfile").Attributes.Item("filename").Value
+                                            lblMDFDataLogFile.Text = listNode.FirstChild.ChildNodes(j).Item("providerlogging").Item("logfile").Attributes("filename").Value
                                     End Select
 
                                 Next
@@ -200,7 +200,7 @@ Public Class Form1
                         listNode = xmlproviders.DocumentElement.Item("startup")
                         For i = 0 To listNode.ChildNodes.Count - 1
                             If listNode.ChildNodes(i).Name <> "administrator" Then
-                                Select Case listNode.ChildNodes(i).Attributes.Item("key").Value
+                                Select Case listNode.ChildNodes(i).Attributes("key").Value
                                     Case "BridgeServerIP"
                                         txtMDFServerIP.Text = listNode.ChildNodes(i).Attributes(1).Value
                                     Case "BridgeServerPort"
@@ -221,7 +221,7 @@ Public Class Form1
                         listNode = xmlproviders.DocumentElement.Item("startup")
                         For i = 0 To listNode.ChildNodes.Count - 1
                             If listNode.ChildNodes(i).Name <> "administrator" Then
-                                If listNode.ChildNodes(i).Attributes.Item("key").Value.ToUpper = "OrdersLogFile".ToUpper Then
+                                If listNode.ChildNodes(i).Attributes("key").Value.ToUpper = "OrdersLogFile".ToUpper Then
                                     lblOrdersLogFile.Text = listNode.ChildNodes(i).Attributes(1).Value
                                 End If
                             End If
@@ -658,7 +658,7 @@ Public Class Form1
             x.ServerIP = Me.txteBServerIP.Text
             x.ServerPort = Me.txteBPortNumber.Text
             x.UserType = "MARKETDATA"
-            If x.Connect <> "OK" Then
+            If x.Connect <> "0" Then
                 Me.mdfConfig = x.GetMDFAdapterSettings
                 Dim activeMkts As Object = x.GetMarketData
 
@@ -742,23 +742,23 @@ Public Class Form1
                     If listNodeCol.ChildNodes(i).Name.ToUpper = "providers".ToUpper Then
 
                         For j = 0 To listNodeCol.FirstChild.ChildNodes.Count - 1
-                            Select Case listNodeCol.FirstChild.ChildNodes(j).Attributes.Item("name").Value.ToUpper
+                            Select Case listNodeCol.FirstChild.ChildNodes(j).Attributes("name").Value.ToUpper
 
                                 Case "OrdersLogging".ToUpper
                                     If chcMDFMsgLogging.Checked = False Then
                                         ' Flags are written as "True" and "False", the forms that
                                         ' Form1_Load reads back without regard to case.
-                                        listNodeCol.FirstChild.ChildNodes(j).Attributes.Item("value").Value = "False"
+                                        listNodeCol.FirstChild.ChildNodes(j).Attributes("value").Value = "False"
                                     Else
 
-                                        listNodeCol.FirstChild.ChildNodes(j).Attributes.Item("value").Value = "True"
+                                        listNodeCol.FirstChild.ChildNodes(j).Attributes("value").Value = "True"
                                     End If
                                 Case "MarketDataLogging".ToUpper
                                     If chcMDFDataLogging.Checked = False Then
-                                        listNodeCol.FirstChild.ChildNodes(j).Attributes.Item("value").Value = "False"
+                                        listNodeCol.FirstChild.ChildNodes(j).Attributes("value").Value = "False"
                                     Else
 
-                                        listNodeCol.FirstChild.ChildNodes(j).Attributes.Item("value").Value = "True"
+                                        listNodeCol.FirstChild.ChildNodes(j).Attributes("value").Value = "True"
                                     End If
                             End Select
                         Next

@@ -4,6 +4,11 @@ Imports TaltaLor.SharedServices.Integration
 
 <Collection("Trading server")>
 Public Class APIAdapterTests
+    Private ReadOnly m_Servers As TradingServer
+
+    Public Sub New(ByVal servers As TradingServer)
+        m_Servers = servers
+    End Sub
 
     <Fact>
     Public Sub ConnectGivesTheUsersIdAndDisConnectLogsOut()
@@ -23,7 +28,7 @@ Public Class APIAdapterTests
         Dim adapter As ISystemAdapter = AdapterFactory.GetSystemInstance()
         Dim settings As MDFAdapterSettings = adapter.GetMDFAdapterSettings()
         Assert.Equal("127.0.0.1", settings.ServerURL)
-        Assert.Equal(TradingServer.FeedPort.ToString(), settings.ServerPort)
+        Assert.Equal(m_Servers.FeedPort.ToString(), settings.ServerPort)
         Assert.Equal("trader", settings.UserName)
         Assert.Equal("secret", settings.Password)
         Assert.Equal("Client", settings.UserType)
