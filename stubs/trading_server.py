@@ -4,10 +4,10 @@
 One HTTP server on 127.0.0.1:PORT that clients reach as their HTTP proxy (http_proxy, or
 WebRequest.DefaultWebProxy), so the code's fixed addresses arrive unchanged: it answers by path
 and ignores the host name. Its data (users, markets, tickers, the feed server, the announced
-program version, its clock offset) is read from server_data.json beside it; FEED_PORT, when given,
-replaces the feed server's port.
+program version, its clock offset) is read from server_data.json beside it, or from DATAFILE;
+FEED_PORT, when given, replaces the feed server's port.
 
-usage: trading_server.py PORT [FEED_PORT]
+usage: trading_server.py PORT [FEED_PORT] [DATAFILE]
 """
 import datetime
 import itertools
@@ -20,7 +20,8 @@ import xmlrpc.client
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 from urllib.parse import parse_qs, unquote_plus, urlsplit
 
-DATA = json.load(open(os.path.join(os.path.dirname(os.path.abspath(__file__)), "server_data.json")))
+DATA = json.load(open(sys.argv[3] if len(sys.argv) > 3 else
+                      os.path.join(os.path.dirname(os.path.abspath(__file__)), "server_data.json")))
 if len(sys.argv) > 2:
     DATA["feed"]["port"] = int(sys.argv[2])
 TICKERS = {str(t["id"]): t for t in DATA["tickers"]}

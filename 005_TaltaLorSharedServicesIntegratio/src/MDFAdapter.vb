@@ -26,6 +26,11 @@ Public Class MDFAdapter
     Private m_LoggedIn As Boolean
     Private m_LoginAnswer As New AutoResetEvent(False)
     Private m_SyncObj As New Object
+    ''' <summary>
+    ''' Connected reaches its handlers through the creating thread's synchronization context, so a
+    ''' caller that attaches its handlers after the adapter has logged in still hears it.
+    ''' </summary>
+    Private ReadOnly m_Context As SynchronizationContext = SynchronizationContext.Current
 
     Public Sub New()
         Me.New(ConfigurationManager.AppSettings(LoadMDFSettingsFromConfigFile) <> Nothing AndAlso Boolean.Parse(ConfigurationManager.AppSettings(LoadMDFSettingsFromConfigFile)))
@@ -169,7 +174,13 @@ Public Class MDFAdapter
             Case "LOGIN"
                 Dim wasLoggedIn As Boolean = m_LoggedIn
                 m_LoggedIn = fields.Length > 1 AndAlso fields(1) = "OK"
-                If m_LoggedIn And Not wasLoggedIn Then RaiseEvent Connected()
+                If m_LoggedIn And Not wasLoggedIn Then
+                    If m_Context Is Nothing Then
+                        RaiseEvent Connected()
+                    Else
+                        m_Context.Post(Sub(state) RaiseEvent Connected(), Nothing)
+                    End If
+                End If
                 m_LoginAnswer.Set()
             Case "QUOTE"
                 If fields.Length < 6 Then Exit Select

@@ -8,6 +8,7 @@ Public Class APIAdapterTests
 
     Public Sub New(ByVal servers As TradingServer)
         m_Servers = servers
+        m_Servers.Use()
     End Sub
 
     <Fact>

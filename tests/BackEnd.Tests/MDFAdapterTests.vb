@@ -21,11 +21,11 @@ Public Class MDFAdapterTests
     <Fact>
     Public Sub LoginIsAcceptedOrRefusedByTheServer()
         Dim adapter As New MDFAdapter(False)
-        Dim connected As Boolean
-        AddHandler adapter.Connected, Sub() connected = True
+        Dim connected As New ManualResetEventSlim()
+        AddHandler adapter.Connected, Sub() connected.Set()
         Assert.True(adapter.Initialize(Settings("secret")))
         Assert.True(adapter.Initialized)
-        Assert.True(connected)
+        Assert.True(connected.Wait(3000))
 
         Dim refused As New MDFAdapter(False)
         Dim answers As New List(Of Boolean)

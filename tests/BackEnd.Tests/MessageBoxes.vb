@@ -2,24 +2,44 @@ Imports System.Reflection
 Imports System.Windows.Forms
 
 ''' <summary>
-''' Answers the message boxes that a form shows on this thread, and keeps their texts.
+''' Answers the message boxes that the forms show, on whichever thread, and keeps their texts.
 ''' </summary>
 Friend Class MessageBoxes
     Implements IDisposable
 
-    Public ReadOnly Texts As New List(Of String)
+    Private ReadOnly m_Texts As New List(Of String)
+    Private ReadOnly m_Answered As New HashSet(Of Form)
     Public Answer As DialogResult = DialogResult.OK
-    Private WithEvents m_Timer As New Timer With {.Interval = 50}
+    Private ReadOnly m_Timer As Threading.Timer
 
     Public Sub New()
-        m_Timer.Start()
+        m_Timer = New Threading.Timer(AddressOf Answering, Nothing, 50, 50)
     End Sub
 
-    Private Sub Answering(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
-        For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-            Texts.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
-            box.DialogResult = Answer
-        Next
+    Public ReadOnly Property Texts As List(Of String)
+        Get
+            SyncLock m_Texts
+                Return New List(Of String)(m_Texts)
+            End SyncLock
+        End Get
+    End Property
+
+    Private Sub Answering(ByVal state As Object)
+        Try
+            For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                SyncLock m_Texts
+                    If Not m_Answered.Add(box) Then Continue For
+                End SyncLock
+                box.BeginInvoke(Sub()
+                                    SyncLock m_Texts
+                                        m_Texts.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
+                                    End SyncLock
+                                    box.DialogResult = Answer
+                                End Sub)
+            Next
+        Catch ex As InvalidOperationException
+            ' The forms changed while they were read; the next tick reads them again.
+        End Try
     End Sub
 
     ''' <summary>

@@ -26,6 +26,7 @@ Public Class SettingsProgramTests
 
     Public Sub New(ByVal servers As TradingServer)
         m_Servers = servers
+        m_Servers.Use()
         CopyFolder(Shipped, Path.Combine(Folder, "config"))
         Environment.SetEnvironmentVariable("localappdata", Path.Combine(Folder, "config"))
         Environment.CurrentDirectory = Path.Combine(Folder, "config")

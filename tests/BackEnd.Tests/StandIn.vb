@@ -16,7 +16,7 @@ Friend Class StandIn
         listener.Start()
         Port = CType(listener.LocalEndpoint, IPEndPoint).Port
         listener.Stop()
-        Dim info As New ProcessStartInfo("python3", String.Join(" ", {Path.Combine(StubsFolder, script), Port.ToString()}.Concat(args)))
+        Dim info As New ProcessStartInfo("python3", String.Join(" ", {Path.Combine(StubsFolder, script), Port.ToString()}.Concat(args.Where(Function(arg) arg IsNot Nothing))))
         info.UseShellExecute = False
         info.RedirectStandardOutput = True
         m_Process = Process.Start(info)
@@ -43,7 +43,8 @@ Friend Class StandIn
     End Property
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Not m_Process.HasExited Then m_Process.Kill()
+        If m_Process.HasExited Then Return
+        m_Process.Kill()
         m_Process.WaitForExit()
     End Sub
 End Class

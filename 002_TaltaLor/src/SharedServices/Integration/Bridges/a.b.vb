@@ -265,7 +265,7 @@ Public Class DataFeedProvider
                 Exit Sub
 
             ElseIf InStr(Me.InputTextBox.Text, "ADDITEM") Then
-                Dim splitSymbol As String() = Split(Me.InputTextBox.Text, "")
+                Dim splitSymbol As String() = Split(Me.InputTextBox.Text, vbTab)
                 Dim symbol As String = Split(splitSymbol(1), "@")(0)
                 Dim market As String = ""
                 Dim price As Single = Single.Parse(splitSymbol(2)) * -1
@@ -324,9 +324,9 @@ Public Class DataFeedProvider
                 Exit Sub
 
 
-            ElseIf InStr(Me.InputTextBox.Text, "") Then
+            ElseIf InStr(Me.InputTextBox.Text, vbTab) Then
                 Try
-                    Dim strSplitTickerAddInstruction As String() = Split(Me.InputTextBox.Text, "")
+                    Dim strSplitTickerAddInstruction As String() = Split(Me.InputTextBox.Text, vbTab)
 
                     Dim tickerDescriptorString As String = strSplitTickerAddInstruction(0)
                     Dim symbol As String = Split(tickerDescriptorString, "@")(0)
@@ -456,7 +456,7 @@ Public Class DataFeedProvider
 #Region "Public API"
     Public Function CheckCurrentVersion() As String
         Dim address As String = "http://www.vendor.example/backup/v5/ChartWrapper.ini"
-        Return Me.m_APIAdapterObj.GetHTMLPage(address, False, "80", False, "", 0, "", "", "")
+        Return Me.m_APIAdapterObj.GetHTMLPage(address, False, "GET", False, "", 0, "", "", "")
     End Function
 
     ''' <summary>
@@ -512,7 +512,7 @@ Public Class DataFeedProvider
 
                 End If
                 Dim Url As String = "http://vendor.example:8080/ObjectServer?cmd=tck2&tstamp=" & Me.HttpTimeStamp & "&tck=xx " & symbolPeriod & "&req=" & request & "&it=y"
-                strResponse = Me.m_APIAdapterObj.GetHTMLPage(Url, False, "80", False, "", 0, "", "", "")
+                strResponse = Me.m_APIAdapterObj.GetHTMLPage(Url, False, "GET", False, "", 0, "", "", "")
                 ' A response whose numeric value is -1 or -2 ends the poll unprocessed and leaves
                 ' HttpTimeStamp unchanged.
                 If Val(strResponse) = -2 Or Val(strResponse) = -1 Then
@@ -536,7 +536,7 @@ Public Class DataFeedProvider
             ' Always asks from the fixed epoch stamp rather than HttpTimeStamp. ProcessHttpData
             ' still overwrites HttpTimeStamp with this response's stamp.
             Dim url As String = "http://vendor.example:8080/ObjectServer?cmd=tck2&tstamp=Thu%20Jan%2001%2002:00:00%20EST%201970&tk=" & tickers & "&it=y"
-            Dim response As String = Me.m_APIAdapterObj.GetHTMLPage(url, False, "80", False, "", 0, "", "", "")
+            Dim response As String = Me.m_APIAdapterObj.GetHTMLPage(url, False, "GET", False, "", 0, "", "", "")
 
             ProcessHttpData(response)
         Catch ex As Exception
