@@ -23,7 +23,7 @@ Friend Class Bridge
         Environment.SetEnvironmentVariable("NSTFEED_LOG", m_Log)
         Dim domain As AppDomain = AppDomain.CreateDomain("Bridge" & Path.GetFileName(m_Log), Nothing, AppDomain.CurrentDomain.SetupInformation)
         m_Program = CType(domain.CreateInstanceAndUnwrap(GetType(BridgeProgram).Assembly.FullName, GetType(BridgeProgram).FullName), BridgeProgram)
-        m_Program.Start(Servers.Port)
+        m_Program.Start(Servers.Port, withFeed)
     End Sub
 
     ''' <summary>
@@ -92,7 +92,11 @@ Public Class BridgeProgram
     Private m_Form As Form1
     Private m_Boxes As MessageBoxes
 
-    Public Sub Start(ByVal proxyPort As Integer)
+    ''' <summary>
+    ''' Starts the bridge and waits until its start is done: with a feed server, until it has handled
+    ''' the feed's login.
+    ''' </summary>
+    Public Sub Start(ByVal proxyPort As Integer, ByVal withFeed As Boolean)
         WebRequest.DefaultWebProxy = New WebProxy("127.0.0.1", proxyPort)
         m_Boxes = New MessageBoxes()
         m_Thread = New Thread(Sub()
@@ -107,6 +111,7 @@ Public Class BridgeProgram
         Bridge.WaitFor(Function() m_Failure IsNot Nothing OrElse Application.OpenForms.OfType(Of Form1)().Any(Function(f) Member(f, "EVTEDORDataFeed") IsNot Nothing))
         If m_Failure IsNot Nothing Then Throw New InvalidOperationException(m_Failure.ToString())
         m_Form = Application.OpenForms.OfType(Of Form1)().Single()
+        If withFeed Then Bridge.WaitFor(Function() CBool(Read({"EVTEDORDataFeed", "StreamAvailable"})))
     End Sub
 
     Private Shared Function Member(ByVal target As Object, ByVal name As String) As Object
@@ -146,7 +151,11 @@ Public Class BridgeProgram
 
     Public Sub [Stop]()
         CType(Read({"EVTEDORDataFeed"}), DataFeedProvider).MostActiveTickers.Dispose()
-        If m_Thread.IsAlive Then m_Form.Invoke(Sub() m_Form.Close())
+        Try
+            If m_Thread.IsAlive Then m_Form.Invoke(Sub() m_Form.Close())
+        Catch ex As InvalidOperationException
+            ' The form closed meanwhile.
+        End Try
         m_Thread.Join(10000)
         m_Boxes.Dispose()
     End Sub
