@@ -12,9 +12,13 @@ Public Class MDFAdapterTests
                                             .UserType = "Client", .EOLChar = ChrW(10), .PacketSize = 4096, .LineMode = True, .LanguageID = Languages.English}
     End Function
 
-    Private Function LoggedIn() As MDFAdapter
+    ''' <summary>
+    ''' An adapter logged in as trader, whose quotes are collected in quotes.
+    ''' </summary>
+    Private Function LoggedIn(ByVal quotes As BlockingCollection(Of MDFReceivedDataArgs)) As MDFAdapter
         Dim adapter As New MDFAdapter(False)
         Assert.True(adapter.Initialize(Settings("secret")))
+        AddHandler adapter.ReceiveMDFMessage, Sub(sender, e) quotes.Add(e)
         Return adapter
     End Function
 
@@ -44,9 +48,8 @@ Public Class MDFAdapterTests
 
     <Fact>
     Public Sub QuotesArriveForAWatchedSymbolUntilItIsRemoved()
-        Dim adapter = LoggedIn()
         Dim quotes As New BlockingCollection(Of MDFReceivedDataArgs)
-        AddHandler adapter.ReceiveMDFMessage, Sub(sender, e) quotes.Add(e)
+        Dim adapter = LoggedIn(quotes)
         Assert.True(adapter.AddSymbolToWatchList("COMI", ""))
         Dim first, second As MDFReceivedDataArgs
         Assert.True(quotes.TryTake(first, 3000))
@@ -64,9 +67,8 @@ Public Class MDFAdapterTests
 
     <Fact>
     Public Sub APriceRequestIsAnswered()
-        Dim adapter = LoggedIn()
         Dim quotes As New BlockingCollection(Of MDFReceivedDataArgs)
-        AddHandler adapter.ReceiveMDFMessage, Sub(sender, e) quotes.Add(e)
+        Dim adapter = LoggedIn(quotes)
         Assert.True(adapter.MarketDepthRequest("ETEL"))
         Dim answer As MDFReceivedDataArgs
         Assert.True(quotes.TryTake(answer, 3000))
@@ -76,7 +78,7 @@ Public Class MDFAdapterTests
 
     <Fact>
     Public Sub FinalizeEndsTheConnection()
-        Dim adapter = LoggedIn()
+        Dim adapter = LoggedIn(New BlockingCollection(Of MDFReceivedDataArgs))
         Dim disconnected As New ManualResetEventSlim()
         AddHandler adapter.Disconnected, Sub() disconnected.Set()
         adapter.Finalize()

@@ -65,6 +65,12 @@ Public Class SettingsProgramTests
         Windows.Forms.Application.DoEvents()
     End Sub
 
+    Private Shared Sub VerifyExchangeAs(ByVal form As Form, ByVal user As String, ByVal password As String)
+        MessageBoxes.Find(Of TextBox)(form, "txteBUserName").Text = user
+        MessageBoxes.Find(Of TextBox)(form, "txteBPassword").Text = password
+        Click(form, "btnVerifyeBSettings")
+    End Sub
+
     Private Shared Function Enabled(ByVal form As Form, ByVal name As String) As Boolean
         Return MessageBoxes.Find(Of Control)(form, name).Enabled
     End Function
@@ -99,9 +105,7 @@ Public Class SettingsProgramTests
     <Fact>
     Public Sub VerifyingTheExchangeSettingsFillsTheFeedServerAndWritesTheTickers()
         Dim form As Form = Open()
-        MessageBoxes.Find(Of TextBox)(form, "txteBUserName").Text = "viewer"
-        MessageBoxes.Find(Of TextBox)(form, "txteBPassword").Text = "look"
-        Click(form, "btnVerifyeBSettings")
+        VerifyExchangeAs(form, "viewer", "look")
         Assert.Equal({"127.0.0.1", m_Servers.FeedPort.ToString(), "viewer", "look"}, {Text(form, "txtMDFServerIP"), Text(form, "txtMDFServerPort"), Text(form, "txtMDFUserName"), Text(form, "txtMDFPassword")})
         Assert.Equal("Finished", Text(form, "lbleBVerificationNotification"))
         Assert.True(Enabled(form, "btnApply"))
@@ -140,9 +144,7 @@ Public Class SettingsProgramTests
     <Fact>
     Public Sub ApplyAndOkSaveBothFiles()
         Dim form As Form = Open()
-        MessageBoxes.Find(Of TextBox)(form, "txteBUserName").Text = "viewer"
-        MessageBoxes.Find(Of TextBox)(form, "txteBPassword").Text = "look"
-        Click(form, "btnVerifyeBSettings")
+        VerifyExchangeAs(form, "viewer", "look")
         MessageBoxes.Find(Of CheckBox)(form, "chcMDFDataLogging").Checked = True
         MessageBoxes.Find(Of CheckBox)(form, "chcMDFMsgLogging").Checked = False
         Click(form, "btnApply")
