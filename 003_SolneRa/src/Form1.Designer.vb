@@ -76,7 +76,7 @@ Partial Class Form1
         Me.btnApply.Name = "btnApply"
         Me.btnApply.Size = New System.Drawing.Size(93, 26)
         Me.btnApply.TabIndex = 17
-        Me.btnApply.Text = "Save+Exit"
+        Me.btnApply.Text = "Save"
         Me.btnApply.UseVisualStyleBackColor = True
         '
         'btnCancel
@@ -94,7 +94,7 @@ Partial Class Form1
         Me.btnOK.Name = "btnOK"
         Me.btnOK.Size = New System.Drawing.Size(93, 26)
         Me.btnOK.TabIndex = 15
-        Me.btnOK.Text = "Save"
+        Me.btnOK.Text = "Save+Exit"
         Me.btnOK.UseVisualStyleBackColor = True
         '
         'TabPage3
