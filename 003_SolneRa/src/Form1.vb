@@ -55,11 +55,11 @@ Public Class Form1
                     ' same way.
                     existsettingpath = My.Application.CommandLineArgs(0)
 
-                    Dim eBr As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\Zag\Tech\TaltaLor\BridgeServer", False)
-                    eBr.SetValue("TraderConfigFolder", existsettingpath & "\TaltaLorBridgeServer.xml")
+                    Dim eBr As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\Zag\Tech\TaltaLor\BridgeServer", True)
+                    eBr.SetValue("TraderConfigFolder", existsettingpath)
                     eBr.Close()
 
-                    Dim eBr2 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\WOW6432Node\\Zag\Tech\TaltaLor\BridgeServer", False)
+                    Dim eBr2 As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\WOW6432Node\\Zag\Tech\TaltaLor\BridgeServer", True)
                     eBr2.SetValue("TraderConfigFolder", existsettingpath & "\TaltaLorBridgeServer.xml")
                     eBr2.Close()
                 Catch ex As Exception
@@ -331,8 +331,7 @@ Public Class Form1
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Try
-            ApplySettings()
-            Me.Close()
+            If ApplySettings() Then Me.Close()
 
         Catch ex As Exception
             Dim msg As String = String.Format("error in saving and closing window {0}", ex.ToString)
@@ -354,7 +353,7 @@ Public Class Form1
 
     Private Sub btnApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApply.Click
         Try
-            ApplySettings()
+            If Not ApplySettings() Then Exit Sub
             ' The changes are already written, so the cancel button no longer discards anything.
             Me.btnCancel.Text = "Close"
             Me.btnApply.Enabled = False
@@ -536,24 +535,18 @@ Public Class Form1
             ' text with no link.
             If clickCertURL.Length > 3 Then
                 mytooltip = True
-                If Not myFont Is Nothing Then
-                    myFont.Dispose()
-                    myFont = Nothing
-                End If
+                Dim oldFont As Font = myFont
                 myFont = New Font(lblViewWebsite.Font, FontStyle.Underline)
-                Me.lblViewWebsite.Font.Dispose()
                 Me.lblViewWebsite.Font = myFont
+                If Not oldFont Is Nothing Then oldFont.Dispose()
                 Me.lblViewWebsite.ForeColor = Color.Blue
 
             Else
                 mytooltip = False
-                If Not myFont Is Nothing Then
-                    myFont.Dispose()
-                    myFont = Nothing
-                End If
+                Dim oldFont As Font = myFont
                 myFont = New Font(lblViewWebsite.Font, FontStyle.Regular)
-                Me.lblViewWebsite.Font.Dispose()
                 Me.lblViewWebsite.Font = myFont
+                If Not oldFont Is Nothing Then oldFont.Dispose()
                 Me.lblViewWebsite.ForeColor = Color.Black
 
             End If
@@ -695,10 +688,10 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Writes the form values into both configuration files. Errors are shown here and never reach
-    ''' the caller.
+    ''' Writes the form values into both configuration files. Errors are shown here; the result is
+    ''' True only when both files were saved.
     ''' </summary>
-    Private Sub ApplySettings()
+    Private Function ApplySettings() As Boolean
 
         Try
             Dim myDoc As New XmlDocument()
@@ -795,16 +788,17 @@ Public Class Form1
                 myDoc.Save(certstorefinaleB)
             End If
             MsgBox("Settings saved")
+            Return True
 
         Catch ex As Exception
             ' A failure keeps whatever was saved before it, which may be the first file without
-            ' the second, and "Settings saved" is not shown. btnOK still closes the window because
-            ' the exception does not leave this method.
+            ' the second, and "Settings saved" is not shown. The False result keeps the window open
+            ' and the save buttons enabled.
             MsgBox("error loading configuration file to update the list", MsgBoxStyle.Exclamation)
         End Try
 
 
-    End Sub
+    End Function
 
     Private Sub txteBUserName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txteBUserName.TextChanged
         Try

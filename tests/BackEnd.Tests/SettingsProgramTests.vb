@@ -20,14 +20,13 @@ Public Class SettingsProgramTests
 
     Shared Sub New()
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Folder, "registry"))
-        Directory.CreateDirectory(Path.Combine(Folder, "config"))
-        Process.Start("bash", String.Format("""{0}"" ""{1}"" ""{2}""", Path.Combine(Shipped, "registry.sh"), Path.Combine(Folder, "registry"), Path.Combine(Folder, "config"))).WaitForExit()
     End Sub
 
     Public Sub New(ByVal servers As TradingServer)
         m_Servers = servers
         m_Servers.Use()
         CopyFolder(Shipped, Path.Combine(Folder, "config"))
+        Process.Start("bash", String.Format("""{0}"" ""{1}"" ""{2}""", Path.Combine(Shipped, "registry.sh"), Path.Combine(Folder, "registry"), Path.Combine(Folder, "config"))).WaitForExit()
         Environment.SetEnvironmentVariable("localappdata", Path.Combine(Folder, "config"))
         Environment.CurrentDirectory = Path.Combine(Folder, "config")
     End Sub
@@ -93,11 +92,15 @@ Public Class SettingsProgramTests
         Assert.False(Enabled(form, "btnOK"))
         form.Close()
 
-        ' A folder on the command line takes the place of the registry's folder.
+        ' A folder on the command line takes the place of the registry's folder, and is stored
+        ' there for the next start.
         Dim other As String = Path.Combine(Folder, "other")
         CopyFolder(Shipped, other)
         IO.File.WriteAllText(Path.Combine(other, "Main.xml"), IO.File.ReadAllText(Path.Combine(other, "Main.xml")).Replace("vendor.example", "other.example"))
         form = Open(other)
+        Assert.Equal("other.example", Text(form, "txteBServerIP"))
+        form.Close()
+        form = Open()
         Assert.Equal("other.example", Text(form, "txteBServerIP"))
         form.Close()
     End Sub
@@ -145,6 +148,16 @@ Public Class SettingsProgramTests
     Public Sub ApplyAndOkSaveBothFiles()
         Dim form As Form = Open()
         VerifyExchangeAs(form, "viewer", "look")
+        ' A save that fails keeps the window open and saving possible.
+        Dim trader As String = Path.Combine(Folder, "config", "TaltaLorBridgeServer.xml", "Trader.xml")
+        IO.File.Move(trader, trader & ".away")
+        Click(form, "btnApply")
+        Click(form, "btnOK")
+        Assert.Equal("error loading configuration file to update the list", m_Boxes.Texts.Last())
+        Assert.True(form.Visible)
+        Assert.True(Enabled(form, "btnApply"))
+        IO.File.Move(trader & ".away", trader)
+
         MessageBoxes.Find(Of CheckBox)(form, "chcMDFDataLogging").Checked = True
         MessageBoxes.Find(Of CheckBox)(form, "chcMDFMsgLogging").Checked = False
         Click(form, "btnApply")
