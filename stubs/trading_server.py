@@ -25,7 +25,7 @@ DATA = json.load(open(sys.argv[3] if len(sys.argv) > 3 else
 if len(sys.argv) > 2:
     DATA["feed"]["port"] = int(sys.argv[2])
 TICKERS = {str(t["id"]): t for t in DATA["tickers"]}
-STEPS = {"M1": 1, "M5": 5, "M15": 15, "M30": 30, "H1": 60, "D1": 1440}
+STEPS = {"M1": 1, "M5": 5, "M15": 15, "M30": 30, "H1": 60, "H4": 240, "D1": 1440}
 sessions = {}  # PHPSESSID -> user id, or None before a good login
 orders = {}
 order_ids = itertools.count(5001)
@@ -59,7 +59,7 @@ def bars(ticker_id, days, resolution):
     price, rows, i = TICKERS[ticker_id]["price"], [], 0
     while at <= end:
         p = round(price + 0.01 * (i % 20), 2)
-        rows.append("%s,%s,%s,%s,%s,%d" % (at.strftime("%Y-%m-%d %H:%M"), p, round(p - 0.05, 2), round(p + 0.05, 2), round(p + 0.01, 2), 100 + 10 * (i % 50)))
+        rows.append("%s,%s,%s,%s,%s,%d" % (at.strftime("%d.%m.%Y" if resolution == "D1" else "%Y-%m-%d %H:%M"), p, round(p - 0.05, 2), round(p + 0.05, 2), round(p + 0.01, 2), 100 + 10 * (i % 50)))
         at, i = at + step, i + 1
     return rows
 
@@ -151,9 +151,13 @@ class Handler(BaseHTTPRequestHandler):
             if order is None or order[0] != user:
                 return self.answer("COUNT|*|0")
             _, t, kind, quantity, filled = order
-            fields = ["Order", user, str(t["id"]), query["orderId"], kind, t["symbol"], t["market"], str(quantity), str(t["price"])] + ["0"] * 8
-            fields[13 if filled else 15] = "1"
-            return self.answer("COUNT|*|1\r" + "|*|".join(fields))
+            lot = DATA.get("fill_lot", quantity) if filled else max(quantity, 1)  # one row per execution
+            rows = []
+            for done in range(0, max(quantity, 1), lot):
+                fields = ["Order", user, str(t["id"]), query["orderId"], kind, t["symbol"], t["market"], str(min(lot, quantity - done)), str(t["price"])] + ["0"] * 8
+                fields[13 if filled else 15] = "1"
+                rows.append("|*|".join(fields))
+            return self.answer("COUNT|*|%d\r" % len(rows) + "\r".join(rows))
         self.answer("Not found", 404)
 
     def quotes(self, tickers):

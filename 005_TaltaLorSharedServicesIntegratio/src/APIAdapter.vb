@@ -815,26 +815,26 @@ Partial Public Class APIAdapter
                                                 Completed2 += Val(data2(7))
                                             End If
                                         End If
-                                        If Completed2 = 0 Then
-                                            Dim ordstatus As New OrderStatus
-                                            ordstatus.Completed = completed
-                                            ordstatus.OrderID = CStr(Integer.Parse(tmpOrderList(orderIndex)))
-                                            ordstatus.AveragePrice = Average
-                                            ordstatus.TotalVolume = completed + Expired + rejected + cancelled
-                                            If ordstatus.Completed > 0 Then
-                                                RaiseEvent OrderFilled(Me, ordstatus)
-                                            Else
-                                                Dim cancallationEventArgs As New OrderRejectedEventArgs(ordstatus.OrderID, "TaltaLor server rejected this order")
-                                                RaiseEvent OrderRejected(Me, cancallationEventArgs)
-                                            End If
-
-                                            CheckupFailList.Add(tmpOrderList(orderIndex))
-                                        End If
                                     End If
 
                                 Next
                             End If
                         Next
+                        If Completed2 = 0 And completed + Expired + rejected + cancelled > 0 Then
+                            Dim ordstatus As New OrderStatus
+                            ordstatus.Completed = completed
+                            ordstatus.OrderID = CStr(Integer.Parse(tmpOrderList(orderIndex)))
+                            ordstatus.AveragePrice = Average
+                            ordstatus.TotalVolume = completed + Expired + rejected + cancelled
+                            If ordstatus.Completed > 0 Then
+                                RaiseEvent OrderFilled(Me, ordstatus)
+                            Else
+                                Dim cancallationEventArgs As New OrderRejectedEventArgs(ordstatus.OrderID, "TaltaLor server rejected this order")
+                                RaiseEvent OrderRejected(Me, cancallationEventArgs)
+                            End If
+
+                            CheckupFailList.Add(tmpOrderList(orderIndex))
+                        End If
                     Next
                 Else
                     Exit While
@@ -870,9 +870,12 @@ Partial Public Class APIAdapter
                     Logger.Instance.TraceData(TraceEventType.Verbose, "checking Forex oreders status")
                     For orderIndex = 0 To tmpOrderList.Count - 1
                         str_Status = CheckForexOrderStatus(tmpOrderList(orderIndex))
-                        Dim tmpPendingOrder As PendingForexOrder = m_ForexOrderList(orderIndex)
-                        tmpPendingOrder.ForexOrderIterationNumber = tmpPendingOrder.ForexOrderIterationNumber + 1
-                        m_ForexOrderList(orderIndex) = tmpPendingOrder
+                        Dim tmpPendingOrder As PendingForexOrder
+                        SyncLock m_socketSyncObj
+                            tmpPendingOrder = m_ForexOrderList(orderIndex)
+                            tmpPendingOrder.ForexOrderIterationNumber = tmpPendingOrder.ForexOrderIterationNumber + 1
+                            m_ForexOrderList(orderIndex) = tmpPendingOrder
+                        End SyncLock
                         If str_Status = Nothing Then Continue For
 
                         Dim xmlDocumentorder As XmlDocument = New XmlDocument()
@@ -1097,10 +1100,16 @@ Partial Public Class APIAdapter
             Return Response
         Catch ex As System.Net.WebException
             ' Handle any web exceptions such as a 404
-            If ex.Message = "The remote server returned an error: (403) Forbidden." Then
-                ' Try re-loggin on and re-retrieving the page
+            If ex.Response IsNot Nothing Then ex.Response.Close()
+            If ex.Message = "The remote server returned an error: (403) Forbidden." And Not m_Retrying403 Then
+                ' Try re-loggin on and re-retrieving the page, once
                 Call Authenticate()
-                Return GetHTMLPage(URL)
+                m_Retrying403 = True
+                Try
+                    Return GetHTMLPage(URL, ForexURL, HTTPMethod, UseProxy, ProxyAddress, ProxyPort, UserName, PassWord, Domain)
+                Finally
+                    m_Retrying403 = False
+                End Try
             End If
             Return "-1"
         End Try
@@ -1135,6 +1144,7 @@ Partial Public Class APIAdapter
 
 
     Dim ThreadInifniteLoop As Boolean
+    <ThreadStatic()> Private Shared m_Retrying403 As Boolean
     Dim m_orderThread As System.Threading.Thread
     Dim m_ForexorderThread As System.Threading.Thread
     Dim PHPSessionID, CGISessionID, m_UserID As String
@@ -1215,8 +1225,11 @@ Partial Public Class APIAdapter
         Dim response As XMLRPCResponse
         Try
             request.HostName = (m_ServerIP)
-            request.HostPort = 80 ' Standard HTTP port if connection is to a http(s) server. You can use other ports if connecting to SOAP servers.
+            request.HostPort = Val(m_ServerPort) ' Standard HTTP port if connection is to a http(s) server. You can use other ports if connecting to SOAP servers.
             request.HostURI = "/RPC/XML/general.php"
+            If Val(m_ServerPort) = 443 Then
+                request.SSLFlags = CType(2, XMLRPC_SSLTypes)
+            End If
             request.MethodName = (Method)
 
             strParamPos = 0
@@ -1433,7 +1446,7 @@ Partial Public Class APIAdapter
             hour = 0
             minute = 0
             seconds = 0
-            res = New Date(day, month, year1, hour, minute, seconds)
+            res = New Date(year1, month, day, hour, minute, seconds)
         End If
         Return res
     End Function
@@ -1509,7 +1522,7 @@ Partial Public Class APIAdapter
                 resolution = "H1"
             Case 240
                 timeperiod = 240
-                resolution = "H1"
+                resolution = "H4"
             Case 1440
                 timeperiod = 1440
                 resolution = "D1"
@@ -1613,6 +1626,7 @@ Partial Public Class APIAdapter
         Catch ex As Exception
             Dim errMsg As String = String.Format("Error logging orders in DB {0}.Order action = {1}, Order Quantity = {2}, TickerMarketStatus = {3}TickerID = {4}", ex.ToString(), OrderAction, Quantity, TickerMarketStatus, TickerID)
             Logger.Instance.TraceData(TraceEventType.Critical, errMsg)
+            Throw
         End Try
         Return Nothing
     End Function

@@ -166,8 +166,8 @@ Public Class TickerInfo
                 If TickerSymbol = "0" Then Return TickerSymbol
             Else
                 If m_SqlTickerIDsTableName.Length Then
-                    ' In SQL mode this runs the same TickerId query as GetTickerID.
-                    Dim SqlComString As String = "SELECT TickerId FROM " + m_SqlTickerIDsTableName + " WHERE Symbol=@Symbol OR SymbolAlias=@Symbol"
+                    ' In SQL mode this matches Symbol or SymbolAlias, as GetTickerID does, and returns the Symbol.
+                    Dim SqlComString As String = "SELECT Symbol FROM " + m_SqlTickerIDsTableName + " WHERE Symbol=@Symbol OR SymbolAlias=@Symbol"
                     Dim sqlComand As SqlClient.SqlCommand = New SqlClient.SqlCommand(SqlComString)
                     sqlComand.Parameters.AddWithValue("@Symbol", If(TickerSymbol, String.Empty))
                     sqlComand.Connection = m_SqlConnection
@@ -178,7 +178,7 @@ Public Class TickerInfo
                     If tickerID <> Nothing Then
                         Return tickerID
                     Else
-                        Throw New Exception("Unable to get ticker ID from DB")
+                        Throw New Exception("Unable to get symbol from DB")
                     End If
 
                 Else
@@ -186,6 +186,7 @@ Public Class TickerInfo
                 End If
             End If
         Catch ex As Exception
+            Logger.Instance.TraceData(Diagnostics.TraceEventType.Critical, "Unable to get ticker symbol: {0}, Symbol={1}", ex.ToString, TickerSymbol)
             Return Nothing
         End Try
         Return Nothing
@@ -236,15 +237,14 @@ Public Class TickerInfo
     End Function
 
     ''' <summary>
-    ''' Field 22 is compared as text, so "007" never matches 7. A row of 4 to 22 fields throws
-    ''' IndexOutOfRangeException to the caller.
+    ''' Field 22 is compared as text, so "007" never matches 7. Rows under 23 fields are skipped.
     ''' </summary>
     Public Function GetTickerSymbol(ByVal TickerID As Integer) As String
 
         If Not m_DummyModeSendOrders Then
             For i As Integer = 0 To m_AllTickersMatrix.Length() - 1
                 Dim Columns() As String = m_AllTickersMatrix(i).Split(",") ' total Columns
-                If Columns.Length >= 4 Then
+                If Columns.Length >= 23 Then
                     If Columns(22).ToUpper() = TickerID.ToString.ToUpper() Then
                         Return Columns(21)
                     End If

@@ -34,6 +34,7 @@ Public Class UncompressedGzipResponse
                 System.Windows.Forms.Application.DoEvents()
             End If
         Loop
+        gzipStream.Close()
         ' Rewind so callers read the decompressed body from the first byte.
         output.Seek(0, SeekOrigin.Begin)
         Return output
@@ -51,8 +52,8 @@ Public Class UncompressedGzipResponse
 
     Public Overrides Property ContentLength() As Long
         Get
-            ' This is the original response's length, which is the compressed size.
-            Return Me.cCompressedGzipResponse.ContentLength
+            ' The decompressed length is not known before the body is read.
+            Return -1
         End Get
         Set(ByVal value As Long)
             Me.cCompressedGzipResponse.ContentLength = value

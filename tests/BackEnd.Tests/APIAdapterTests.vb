@@ -22,6 +22,18 @@ Public Class APIAdapterTests
         Dim refused As ISystemAdapter = AdapterFactory.GetSystemInstance()
         refused.Password = "wrong"
         Assert.Equal("0", refused.Connect())
+        ' Pages stay refused when the login fails: one new login, then the failure, at once.
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        Assert.Equal("-1", refused.GetMarketData())
+        Assert.InRange(watch.Elapsed.TotalSeconds, 0, 2)
+
+        ' A server on a port of its own is logged in to on that port.
+        Net.WebRequest.DefaultWebProxy = Nothing
+        Dim direct As ISystemAdapter = AdapterFactory.GetSystemInstance()
+        direct.ServerIP = "127.0.0.1"
+        direct.ServerPort = m_Servers.Port.ToString()
+        Assert.Equal("1001", direct.Connect())
+        m_Servers.Use()
     End Sub
 
     <Fact>
@@ -51,6 +63,20 @@ Public Class APIAdapterTests
         Assert.Equal("ETEL@EGX", info.GetTickerSymbolAlias(102))
         Assert.Equal("BND", info.GetSymbolMarket("TB26"))
         Assert.Throws(Of ArgumentException)(Function() info.GetTickerSymbolAlias(999))
+
+        ' A short row in the cached data is passed over.
+        Dim cache As String = Path.Combine(Path.GetTempPath(), "TickerCache" & Process.GetCurrentProcess().Id)
+        Directory.CreateDirectory(cache)
+        File.WriteAllText(Path.Combine(cache, "sData.txt"), "Market,EGX,Equities,Open" & vbCr & tickers)
+        File.WriteAllText(Path.Combine(cache, "sDataEx.txt"), "")
+        Dim folder As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = cache
+        Try
+            Dim cached As TickerInfo = CType(Activator.CreateInstance(GetType(TickerInfo), True), TickerInfo)
+            Assert.Equal("ETEL", cached.GetTickerSymbol(102))
+        Finally
+            Environment.CurrentDirectory = folder
+        End Try
     End Sub
 
     <Fact>
@@ -66,6 +92,12 @@ Public Class APIAdapterTests
         Assert.Equal(serverNow.Date.AddHours(1), Date.FromOADate(bars(6)))
         Assert.InRange(adapter.ZagServerTimeDifference.TotalMinutes, -61, -59)
         Assert.Equal(60, adapter.MDFDiff)
+
+        ' Four-hour bars, and daily bars, which the server dates day.month.year.
+        Dim fourHours As Double() = adapter.GetSymbolHistoricalData("EGX", "COMI", "2", -240)
+        Assert.Equal(TimeSpan.FromHours(4), Date.FromOADate(fourHours(6)) - Date.FromOADate(fourHours(0)))
+        Dim days As Double() = adapter.GetSymbolHistoricalData("EGX", "COMI", "3", -1440)
+        Assert.Equal({serverNow.Date.AddDays(-2), serverNow.Date}, {Date.FromOADate(days(0)), Date.FromOADate(days(12))})
     End Sub
 
     <Fact>
@@ -83,6 +115,13 @@ Public Class APIAdapterTests
         Assert.Equal(10, status.Completed)
         Assert.Equal(45.5, status.AveragePrice)
         Assert.Contains("Buy, 10, COMI,Commercial Bank,45.45,45.55", File.ReadAllText(AppDomain.CurrentDomain.BaseDirectory & "TestOrders.log"))
+
+        ' An order filled in several executions is reported once, in full.
+        Dim large As String = adapter.SubmitOrder(Order.LongBuy, "EGX", "ETEL", 2500)
+        Assert.True(filled.TryTake(status, 10000))
+        Assert.Equal(large, status.OrderID)
+        Assert.Equal(2500, status.Completed)
+        Assert.False(filled.TryTake(status, 2500))
 
         Dim tooLarge As String = adapter.SubmitOrder(Order.LongSell, "EGX", "ETEL", 20000)
         Dim refusal As OrderRejectedEventArgs
