@@ -167,7 +167,8 @@ class Handler(BaseHTTPRequestHandler):
             t = TICKERS.get(tid.strip())
             if t:
                 p = t["price"]
-                lines.append(",".join(str(v) for v in (t["id"], p, p + 0.05, p, p, 100, stamp, p, 5000, 12, 5000, 12, 5000, 100, p, "raw", 100, "T")))
+                row = (t["id"], p, p + 0.05, p, p, 100, stamp, p, 5000, 12, 5000, 12, 5000, 100, p, "raw", 100, "T")
+                lines.append(",".join(str(v) for v in row[:DATA.get("quote_fields", len(row))]))
         return "\r".join(lines)
 
     def log_message(self, fmt, *args):

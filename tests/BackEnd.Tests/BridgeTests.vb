@@ -45,7 +45,7 @@ Public Class BridgeTests
 
         Dim folder As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "BridgeUpdate" & Process.GetCurrentProcess().Id)).FullName
         Dim data As String = Path.Combine(folder, "server_data.json")
-        File.WriteAllText(data, File.ReadAllText(Path.Combine(StandIn.StubsFolder, "server_data.json")).Replace("1.0.0.53;TaltaLorSetup.exe", "1.0.0.60;TaltaLorUpdate.exe"))
+        File.WriteAllText(data, File.ReadAllText(Path.Combine(StandIn.StubsFolder, "server_data.json")).Replace("1.0.0.53;TaltaLorSetup.exe", "1.1.0.1;TaltaLorUpdate.exe"))
         File.WriteAllText(Path.Combine(folder, "wget"), "#!/bin/sh" & vbLf & "echo ""$@"" > """ & Path.Combine(folder, "wget.args") & """" & vbLf)
         Process.Start("chmod", "+x " & Path.Combine(folder, "wget")).WaitForExit()
         Dim searchPath As String = Environment.GetEnvironmentVariable("PATH")
@@ -110,7 +110,10 @@ Public Class BridgeTests
 
     <Fact>
     Public Sub WithTheFeedDownTickersArePolledOverHttp()
-        Using bridge As New Bridge(withFeed:=False)
+        ' The server's quote rows here end after field 15, the raw message.
+        Dim data As String = Path.Combine(Path.GetTempPath(), "ShortQuotes" & Process.GetCurrentProcess().Id & ".json")
+        File.WriteAllText(data, File.ReadAllText(Path.Combine(StandIn.StubsFolder, "server_data.json")).Replace("""fill_lot""", """quote_fields"": 16, ""fill_lot"""))
+        Using bridge As New Bridge(data, withFeed:=False)
             bridge.Send(AddCommand())
             Assert.True(Bridge.WaitFor(Function() Rows(bridge.Calls(), "COMIEGX").Any(), 15000))
             Assert.Equal({45.5, 5000}, Rows(bridge.Calls(), "COMIEGX").First().Skip(1))

@@ -35,11 +35,11 @@ Public Class Form1
             Console.WriteLine("Current Ver: " + version)
             Dim spl() = version.Split(";")
             Dim ver = spl(0)
-            If CInt(ver.Replace(".", "")) > CInt(Me.MyVersion.Replace(".", "")) Then
+            If New Version(ver) > New Version(Me.MyVersion) Then
                 If MessageBox.Show("New version is available, download and restart?", "New version", MessageBoxButtons.OKCancel) = Windows.Forms.DialogResult.OK Then
                     Dim outFile = spl(1)
                     If outFile.IndexOf(""""c) < 0 AndAlso Not outFile.EndsWith("\") Then
-                        Dim arguments = "https://updates.example/development/Setup/publish.htm? -outfile """ + outFile + """"
+                        Dim arguments = "https://updates.example/development/Setup/publish.htm? -outfile """ + IO.Path.GetFileName(outFile) + """"
                         Dim updateProcess = Process.Start("wget", arguments)
                     End If
 

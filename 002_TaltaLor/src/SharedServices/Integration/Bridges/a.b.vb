@@ -623,9 +623,9 @@ Public Class DataFeedProvider
 
                             arrSplit = tckid.Split("@"c)
                             tmpSymbol = arrSplit(1)
-                            ticktype = MyArr(17)
+                            ticktype = If(MyArr.Length > 17, MyArr(17), Nothing)
 
-                            askVal = MyArr(16)
+                            askVal = If(MyArr.Length > 16, MyArr(16), Nothing)
 
                             askPrice = FormatNumber(Val(MyArr(2)), DecPlace)
 
@@ -666,6 +666,7 @@ Public Class DataFeedProvider
 
                             System.Windows.Forms.Application.DoEvents()
                         Catch ex As Exception
+                            Logger.Instance.TraceData(TraceEventType.Error, "HTTP row skipped: {0} {1}", dataLines(str), ex.Message)
                         End Try
                     End If
 
@@ -766,7 +767,9 @@ Public Class DataFeedProvider
 
             End If
 
-            Me.lastPriceDict(tickerKey) = HistoricalChartBarClose
+            SyncLock Me.lastPriceDict
+                Me.lastPriceDict(tickerKey) = HistoricalChartBarClose
+            End SyncLock
 
         Next
 
@@ -780,46 +783,48 @@ Public Class DataFeedProvider
     ''' </summary>
     Private Sub PerformMDFDataReceived(ByVal aMDFArgsObj As MDFReceivedDataArgs)
 
-        For Each it As TickerDataItem In Me.WorkingList
-            Dim symbolTickerStr As String = aMDFArgsObj.Symbol
+        SyncLock Me.WorkingList
+            For Each it As TickerDataItem In Me.WorkingList
+                Dim symbolTickerStr As String = aMDFArgsObj.Symbol
 
-            Dim lastTimeStamp As Object
+                Dim lastTimeStamp As Object
 
-            lastTimeStamp = Me.m_APIAdapterObj.ZagServerTimeDifference
+                lastTimeStamp = Me.m_APIAdapterObj.ZagServerTimeDifference
 
-            Dim symbolMDFTime As DateTime = aMDFArgsObj.ReceivedDateTime.AddMinutes(Me.m_APIAdapterObj.MDFDiff)
-            Dim symbolTimestampDouble As Double = symbolMDFTime.ToOADate
-            Dim Price As Double = aMDFArgsObj.CurrentPrice
-            Dim volume As Double = aMDFArgsObj.TotalVolume
+                Dim symbolMDFTime As DateTime = aMDFArgsObj.ReceivedDateTime.AddMinutes(Me.m_APIAdapterObj.MDFDiff)
+                Dim symbolTimestampDouble As Double = symbolMDFTime.ToOADate
+                Dim Price As Double = aMDFArgsObj.CurrentPrice
+                Dim volume As Double = aMDFArgsObj.TotalVolume
 
-            symbolTickerStr = symbolTickerStr.Replace("@", "")
-            symbolTickerStr = Trim(symbolTickerStr)
-
-
-            Try
-                Console.WriteLine("ZagServerTimeDifference=" & Me.m_APIAdapterObj.ZagServerTimeDifference.ToString)
-                Console.WriteLine("symbolTimeStampDouble=" & DateTime.FromOADate(symbolTimestampDouble).ToString("HH:mm:ss.fff"))
-                Console.WriteLine("symbol={0}, volume={1}, Price={2}, localSymbolHour={3}, vm={4}, vp={5} ArgTime={6}", DateTime.FromOADate(symbolTimestampDouble).ToString("HH:mm:ss"), Price, volume, symbolTickerStr, it.SymbolLastPrice, it.SymbolLastTimeStamp.ToString("HH:mm:ss"), aMDFArgsObj.ReceivedDateTime.ToString("HH:mm:ss"))
-
-                Logger.Instance.TraceData(TraceEventType.Information, "symbol={0}, volume={1}, Price={2}, localSymbolHour={3}, vm={4}, vp={5} ArgTime={6}", DateTime.FromOADate(symbolTimestampDouble).ToString("HH:mm:ss"), Price, volume, symbolTickerStr, it.SymbolLastPrice, it.SymbolLastTimeStamp.ToString("HH:mm:ss"), aMDFArgsObj.ReceivedDateTime.ToString("HH:mm:ss"))
-
-            Catch ex As Exception
-
-                Logger.Instance.TraceData(TraceEventType.Error, "Error trying to update ticker history")
+                symbolTickerStr = symbolTickerStr.Replace("@", "")
+                symbolTickerStr = Trim(symbolTickerStr)
 
 
-            End Try
+                Try
+                    Console.WriteLine("ZagServerTimeDifference=" & Me.m_APIAdapterObj.ZagServerTimeDifference.ToString)
+                    Console.WriteLine("symbolTimeStampDouble=" & DateTime.FromOADate(symbolTimestampDouble).ToString("HH:mm:ss.fff"))
+                    Console.WriteLine("symbol={0}, volume={1}, Price={2}, localSymbolHour={3}, vm={4}, vp={5} ArgTime={6}", DateTime.FromOADate(symbolTimestampDouble).ToString("HH:mm:ss"), Price, volume, symbolTickerStr, it.SymbolLastPrice, it.SymbolLastTimeStamp.ToString("HH:mm:ss"), aMDFArgsObj.ReceivedDateTime.ToString("HH:mm:ss"))
+
+                    Logger.Instance.TraceData(TraceEventType.Information, "symbol={0}, volume={1}, Price={2}, localSymbolHour={3}, vm={4}, vp={5} ArgTime={6}", DateTime.FromOADate(symbolTimestampDouble).ToString("HH:mm:ss"), Price, volume, symbolTickerStr, it.SymbolLastPrice, it.SymbolLastTimeStamp.ToString("HH:mm:ss"), aMDFArgsObj.ReceivedDateTime.ToString("HH:mm:ss"))
+
+                Catch ex As Exception
+
+                    Logger.Instance.TraceData(TraceEventType.Error, "Error trying to update ticker history")
 
 
-            Dim RegIntVal As Integer = NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 1, symbolTimestampDouble)
-            RegIntVal = NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 2, Price)
-            RegIntVal = NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 3, volume)
-            RegIntVal = NSTCOMMITROW(symbolTickerStr, it.SymbolLastPrice)
-
-            Logger.Instance.TraceData(TraceEventType.Information, "Exiting 'for each TickerDataItem Case in WorkingList..' {0}", Me.exitRequested.ToString)
+                End Try
 
 
-        Next
+                Dim RegIntVal As Integer = NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 1, symbolTimestampDouble)
+                RegIntVal = NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 2, Price)
+                RegIntVal = NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 3, volume)
+                RegIntVal = NSTCOMMITROW(symbolTickerStr, it.SymbolLastPrice)
+
+                Logger.Instance.TraceData(TraceEventType.Information, "Exiting 'for each TickerDataItem Case in WorkingList..' {0}", Me.exitRequested.ToString)
+
+
+            Next
+        End SyncLock
 
     End Sub
 
@@ -852,7 +857,7 @@ Public Class DataFeedProvider
             Try
                 ret = NSTSETUPDATA(_TickerKey, _TickerType, _TickerPrice, _TickerViewDataCollection.Count, _TickerTextDescriber, _TickerPointDatetime)
             Catch ex1 As Exception
-                Logger.Instance.TraceData(TraceEventType.Critical, "Error on NSTSETUPDATA retry: {0}", ex.ToString)
+                Logger.Instance.TraceData(TraceEventType.Critical, "Error on NSTSETUPDATA retry: {0}", ex1.ToString)
                 Throw ex1
             End Try
 
