@@ -105,7 +105,7 @@ Partial Public Class APIAdapter
 
     Public Property MDFDiff() As Integer Implements ISystemAdapter.MDFDiff
         Get
-            If Not ServerTimeVisted Then
+            If Not ServerTimeVisited Then
                 getTime()
             End If
             Return DiffTime
@@ -126,7 +126,7 @@ Partial Public Class APIAdapter
 
     Public serverTime As DateTime
     Public DiffTime As Integer
-    Public ServerTimeVisted As Boolean = False
+    Public ServerTimeVisited As Boolean = False
 
     Public Sub New()
         Try
@@ -160,8 +160,8 @@ Partial Public Class APIAdapter
                 If ConfigurationManager.AppSettings.Item("SQLOrderLogTableName") = Nothing Then
                     Throw New ArgumentException("'SQLOrderLogTableName' Setting not found")
                 End If
-                Dim SQLConnectionString As Object = ConfigurationManager.AppSettings.Item("SQLConnectionString")
-                m_SqlConnection = New SqlConnection(CStr(SQLConnectionString))
+                Dim SQLConnectionString As String = ConfigurationManager.AppSettings.Item("SQLConnectionString")
+                m_SqlConnection = New SqlConnection(SQLConnectionString)
                 m_SqlOrderLogTableName = ConfigurationManager.AppSettings.Item("SQLOrderLogTableName")
             End If
 
@@ -227,22 +227,22 @@ Partial Public Class APIAdapter
             If returnstring = Nothing Then Exit Sub
             serverTime = CalculateServerDateTime(returnstring.Split(Chr(13))(0).Split(","c)(1))
             DiffTime = CInt(Math.Round((serverTime - Date.Now).TotalMinutes))
-            ServerTimeVisted = True
+            ServerTimeVisited = True
         Catch ex As Exception
             Logger.Instance.TraceData(TraceEventType.Critical, "getTime Exception:{0}", ex.ToString())
         End Try
     End Sub
 
     Function GetSymbolHistoricalData(ByVal Market As String, ByVal TickerSymbol As String, ByVal Period As String, ByVal barinterval As Integer) As Double() Implements ISystemAdapter.GetSymbolHistoricalData
-        Dim datapond As Double()
+        Dim historicalData As Double()
         Try
 
             Dim returnstring As String = GetSymbolData(Market, TickerSymbol, Period, barinterval)
-            datapond = Me.ConvertCSVMatrixToDoubleArray(returnstring)
+            historicalData = Me.ConvertCSVMatrixToDoubleArray(returnstring)
         Catch ex As Exception
             Throw ex
         End Try
-        Return datapond
+        Return historicalData
     End Function
     Function SubmitOrder(ByVal OrderAction As Order, ByVal Market As String, ByVal TickerSymbol As String, ByVal Quantity As Integer, Optional ByVal DummyOrderID As String = "", Optional ByVal AdditionalInfo As String = "") As String Implements ISystemAdapter.SubmitOrder
         'Wrapper for the actual API routine
@@ -536,7 +536,7 @@ Partial Public Class APIAdapter
                             tmpPendingOrder.ForexOrderID = strOrderId
                             tmpPendingOrder.ForexOrderIterationNumber = 0
                             tmpPendingOrder.OrderSize = Quantity
-                            tmpPendingOrder.OrederAction = ie_order_action
+                            tmpPendingOrder.OrderAction = ie_order_action
                             tmpPendingOrder.ForexOrderSymbol = TickerSymbol
                             tmpPendingOrder.ClosedOrdersCount = closed_orders_count
 
@@ -668,12 +668,9 @@ Partial Public Class APIAdapter
         MDFSettings.UserName = m_UserName
         MDFSettings.UserType = m_UserType
         'MDF packet size
-        MDFSettings.PacketSize = 4096
-
-
-        MDFSettings.PacketSize = 4096
+        MDFSettings.PacketSize = DefaultMDFServerPacketSize
         'MDF endofline character
-        MDFSettings.EOLChar = Chr(10)
+        MDFSettings.EOLChar = DefaultMDFEOLChar
         MDFSettings.LineMode = True
         'MDF language preference
         MDFSettings.LanguageID = Languages.English
@@ -751,10 +748,10 @@ Partial Public Class APIAdapter
 
 
     Function GetMarketData() As String Implements ISystemAdapter.GetMarketData
-        Dim HTMLPage As Object
+        Dim HTMLPage As String
         Dim final_EBpath As String = m_ServerPath & "/api/MarketInformationAPI.php"
         HTMLPage = GetHTMLPage(final_EBpath)
-        Return CStr(HTMLPage)
+        Return HTMLPage
     End Function
 
 
@@ -762,7 +759,7 @@ Partial Public Class APIAdapter
     Dim m_ForexOrderList As List(Of PendingForexOrder)
     Private Sub CheckOrdersStatus()
         Dim str_Status As String = ""
-        While ThreadInifniteLoop
+        While ThreadInfiniteLoop
             Try
                 Dim CheckupFailList As New List(Of String)
                 If (m_orderList.Count) > 0 Then
@@ -777,22 +774,22 @@ Partial Public Class APIAdapter
                         str_Status = CheckOrderStatus(tmpOrderList(orderIndex)).ToString()
                         If str_Status = Nothing Then Continue For
                         System.IO.File.AppendAllText("mylog.txt", str_Status)
-                        Dim Dataa As String() = str_Status.Split(Chr(13))
+                        Dim statusRows As String() = str_Status.Split(Chr(13))
                         Dim Average As Double = 0
                         Dim completed As Double = 0
                         Dim cancelled As Object = 0
                         Dim rejected As Object = 0
                         Dim Expired As Object = 0
                         Dim Completed2 As Integer = 0
-                        If Dataa.Length < 2 Then Continue For
+                        If statusRows.Length < 2 Then Continue For
                         Dim ind, ind2 As Integer
-                        For ind = 0 To Dataa.Length - 1
-                            Console.WriteLine(CStr(ind) & ":" & Dataa(ind))
+                        For ind = 0 To statusRows.Length - 1
+                            Console.WriteLine(CStr(ind) & ":" & statusRows(ind))
                         Next
 
-                        For ind = 0 To Dataa.Length - 1
+                        For ind = 0 To statusRows.Length - 1
 
-                            Dim data1 As String() = Dataa(ind).Split(Chr(13))
+                            Dim data1 As String() = statusRows(ind).Split(Chr(13))
                             If data1.Length > 0 Then
                                 For ind2 = 0 To data1.Length - 1
                                     Dim tokenised2 As String
@@ -829,8 +826,8 @@ Partial Public Class APIAdapter
                             If ordstatus.Completed > 0 Then
                                 RaiseEvent OrderFilled(Me, ordstatus)
                             Else
-                                Dim cancallationEventArgs As New OrderRejectedEventArgs(ordstatus.OrderID, "TaltaLor server rejected this order")
-                                RaiseEvent OrderRejected(Me, cancallationEventArgs)
+                                Dim rejectionEventArgs As New OrderRejectedEventArgs(ordstatus.OrderID, "TaltaLor server rejected this order")
+                                RaiseEvent OrderRejected(Me, rejectionEventArgs)
                             End If
 
                             CheckupFailList.Add(tmpOrderList(orderIndex))
@@ -857,7 +854,7 @@ Partial Public Class APIAdapter
 
     Private Sub CheckForexOrdersStatus()
         Dim str_Status As String = ""
-        While ThreadInifniteLoop
+        While ThreadInfiniteLoop
             Try
                 Dim CheckupFailList As New List(Of PendingForexOrder)
                 If (m_ForexOrderList.Count) > 0 Then
@@ -891,14 +888,14 @@ Partial Public Class APIAdapter
                         If orderCode = "2" Or orderCode = "8" Or orderCode = "5" Then 'Order successful or rejected
                             If orderCode = "5" Then
                                 tmpPendingOrder = tmpOrderList(orderIndex)
-                                Dim cancallationEventArgs As New OrderRejectedEventArgs(tmpPendingOrder.ForexOrderID, "Forex server rejected this order. Code=5")
-                                RaiseEvent OrderRejected(Me, cancallationEventArgs)
+                                Dim rejectionEventArgs As New OrderRejectedEventArgs(tmpPendingOrder.ForexOrderID, "Forex server rejected this order. Code=5")
+                                RaiseEvent OrderRejected(Me, rejectionEventArgs)
                                 CheckupFailList.Add(tmpOrderList(orderIndex))
                             Else
                                 Dim ForexPrice As String = ""
                                 If orderCode = "8" Then 'close order
                                     tmpPendingOrder = tmpOrderList(orderIndex)
-                                    If tmpPendingOrder.OrederAction = "close_order" Then
+                                    If tmpPendingOrder.OrderAction = "close_order" Then
                                         Dim forex_size As Double
                                         forex_size = CheckForexClosedOrderFilled(tmpPendingOrder.ForexOrderID, tmpPendingOrder.ClosedOrdersCount)
                                         If forex_size > 0 Then
@@ -911,11 +908,11 @@ Partial Public Class APIAdapter
                                             CheckupFailList.Add(tmpOrderList(orderIndex))
 
                                         Else
-                                            Dim cancallationEventArgs As New OrderRejectedEventArgs(tmpPendingOrder.ForexOrderID, "Forex server rejected this order")
-                                            RaiseEvent OrderRejected(Me, cancallationEventArgs)
+                                            Dim rejectionEventArgs As New OrderRejectedEventArgs(tmpPendingOrder.ForexOrderID, "Forex server rejected this order")
+                                            RaiseEvent OrderRejected(Me, rejectionEventArgs)
                                             CheckupFailList.Add(tmpOrderList(orderIndex))
                                         End If
-                                    ElseIf tmpPendingOrder.OrederAction = "ie_open" Then
+                                    ElseIf tmpPendingOrder.OrderAction = "ie_open" Then
                                         ForexPrice = xmlDocumentorder.SelectSingleNode("//answer/price").InnerText
                                         Dim tmpSize As String = xmlDocumentorder.SelectSingleNode("//answer/size").InnerText
                                         Dim ordstatus As New OrderStatus
@@ -1143,14 +1140,14 @@ Partial Public Class APIAdapter
     End Function
 
 
-    Dim ThreadInifniteLoop As Boolean
+    Dim ThreadInfiniteLoop As Boolean
     <ThreadStatic()> Private Shared m_Retrying403 As Boolean
     Dim m_orderThread As System.Threading.Thread
     Dim m_ForexorderThread As System.Threading.Thread
     Dim PHPSessionID, CGISessionID, m_UserID As String
     Private Function Authenticate() As String
         Try
-            ThreadInifniteLoop = True
+            ThreadInfiniteLoop = True
             Dim bod As String = m_Password
             'Password encrytion
             Dim enc As String = Encrypt_Decrypt(bod)
@@ -1163,7 +1160,7 @@ Partial Public Class APIAdapter
                     m_UserID = str2
                 End If
             End If
-            ThreadInifniteLoop = True
+            ThreadInfiniteLoop = True
             Return str2
 
 
@@ -1191,7 +1188,7 @@ Partial Public Class APIAdapter
                     Return False
                 End If
             End If
-            ThreadInifniteLoop = False
+            ThreadInfiniteLoop = False
             Return True
         Catch ex As Exception
             Logger.Instance.TraceData(TraceEventType.Critical, "eBrokerage server logout fails: {0}, Username = {1},UserType = {2}", ex.ToString(), m_UserName, m_UserType)
@@ -1492,7 +1489,6 @@ Partial Public Class APIAdapter
 
     Private Function GetSymbolData(ByVal Market As String, ByVal TickerSymbol As String, ByVal Period As String, ByVal barinterval As Integer) As String
         If Val(Period) <= 0 Then Period = "1" 'seting period to one if zero or text
-        Dim TickerSample As String = Period
         Dim tickerId As String = "0"
         If Not TickerSymbol = "0" Then
             tickerId = TickerInfo.GetTickerInfo.GetTickerID(Market, TickerSymbol)
@@ -1501,33 +1497,24 @@ Partial Public Class APIAdapter
             Logger.Instance.TraceData(TraceEventType.Critical, "Cannot find ticker symbol in eb. TickerSymbol= {0}, Market= {1}", TickerSymbol, Market)
             Return Nothing
         End If
-        Dim variab As Integer = barinterval * (-1)
-        Dim timeperiod As Object
+        Dim barMinutes As Integer = barinterval * (-1)
         Dim resolution As String
-        Select Case variab
+        Select Case barMinutes
             Case 1
-                timeperiod = 1
                 resolution = "M1"
             Case 5
-                timeperiod = 5
                 resolution = "M5"
             Case 15
-                timeperiod = 15
                 resolution = "M15"
             Case 30
-                timeperiod = 30
                 resolution = "M30"
             Case 60
-                timeperiod = 60
                 resolution = "H1"
             Case 240
-                timeperiod = 240
                 resolution = "H4"
             Case 1440
-                timeperiod = 1440
                 resolution = "D1"
             Case Else
-                timeperiod = 1
                 resolution = "M1"
         End Select
         Dim post_string As String = "?ticker_id=" & tickerId & "&days=" & Period & "&resolution=" & resolution
@@ -1558,7 +1545,7 @@ Partial Public Class APIAdapter
                 Logger.Instance.TraceData(TraceEventType.Error, "Order Log FilePath not found")
                 Return Nothing
             End If
-            Dim lineToWrite As Object
+            Dim lineToWrite As String
             If Not System.IO.File.Exists(m_OrderLogFile) Then
                 Dim headerString As String = "Order action, Quantity, Symbol, Description, Last bid, Last ask , Last bid vol, Last ask vol, Last price, Last high price, Last low price, Max price, Min price,DummyMode"
                 System.IO.File.AppendAllText(m_OrderLogFile, headerString)
@@ -1574,7 +1561,7 @@ Partial Public Class APIAdapter
             Else
                 lineToWrite = lineToWrite & "," & m_DummyModeSendOrders.ToString()
             End If
-            System.IO.File.AppendAllText(m_OrderLogFile, CStr(lineToWrite))
+            System.IO.File.AppendAllText(m_OrderLogFile, lineToWrite)
         Catch ex As Exception
             Dim errMsg As String = String.Format("Error logging orders in file {0}.Order action = {1}, Order Quantity = {2}, TickerMarketStatus = {3}", ex.ToString(), OrderAction, Quantity, TickerMarketStatus)
             Logger.Instance.TraceData(TraceEventType.Critical, errMsg)

@@ -7,10 +7,7 @@ Public Class AdapterFactory
     ''' this concrete type must stay.
     ''' </summary>
     Public Shared Function GetSystemInstance() As ISystemAdapter
-        Dim Instance As APIAdapter
-        Instance = New APIAdapter()
-
-        Return Instance
+        Return New APIAdapter()
     End Function
 
     ''' <summary>

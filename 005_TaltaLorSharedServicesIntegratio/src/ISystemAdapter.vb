@@ -23,7 +23,7 @@ Public Structure PendingForexOrder
     Public ForexOrderSymbol As String
     Public ForexOrderIterationNumber As Integer
     Public OrderSize As Double
-    Public OrederAction As String
+    Public OrderAction As String
     Public ClosedOrdersCount As Integer
 End Structure
 #End Region

@@ -3,7 +3,7 @@
 ''' </summary>
 Public Class MDFReceivedDataArgs
     Inherits EventArgs
-#Region " Private Memebers "
+#Region " Private Members "
     ''' <summary>
     ''' Requested Symbol
     ''' </summary>

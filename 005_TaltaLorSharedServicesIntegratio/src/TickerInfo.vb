@@ -173,10 +173,10 @@ Public Class TickerInfo
                     sqlComand.Connection = m_SqlConnection
 
                     If m_SqlConnection.State <> ConnectionState.Open Then m_SqlConnection.Open()
-                    Dim tickerID As String = CType(sqlComand.ExecuteScalar(), String)
+                    Dim symbol As String = CType(sqlComand.ExecuteScalar(), String)
 
-                    If tickerID <> Nothing Then
-                        Return tickerID
+                    If symbol <> Nothing Then
+                        Return symbol
                     Else
                         Throw New Exception("Unable to get symbol from DB")
                     End If
@@ -288,8 +288,8 @@ Public Class TickerInfo
         For i As Integer = 0 To m_AllTickersMatrix.Length() - 1
             Dim Columns() As String = m_AllTickersMatrix(i).Split(",") ' total Columns
             If Columns.Length >= 22 Then
-                Dim SymbolXX As String = LTrim(RTrim(Columns(21).ToUpper()))
-                If (SymbolXX = SymbolX.ToString.ToUpper()) Then
+                Dim rowSymbol As String = LTrim(RTrim(Columns(21).ToUpper()))
+                If (rowSymbol = SymbolX.ToString.ToUpper()) Then
                     Return Columns(1)
                 End If
             End If

@@ -7,14 +7,14 @@ Imports System.Windows.Forms
 
 Public Class UncompressedGzipResponse
     Inherits WebResponse
-    Private cCompressedGzipResponse As HttpWebResponse
+    Private m_CompressedGzipResponse As HttpWebResponse
     Public Sub New(ByVal compressedGzipResponse As HttpWebResponse)
-        Me.cCompressedGzipResponse = compressedGzipResponse
+        Me.m_CompressedGzipResponse = compressedGzipResponse
     End Sub
 
     Public Overrides Function GetResponseStream() As Stream
         ' Each call reads the whole body into memory before returning.
-        Dim gzipStream As Stream = New GZipStream(Me.cCompressedGzipResponse.GetResponseStream(), CompressionMode.Decompress)
+        Dim gzipStream As Stream = New GZipStream(Me.m_CompressedGzipResponse.GetResponseStream(), CompressionMode.Decompress)
         Dim output As MemoryStream = New MemoryStream()
 
         Dim totalBytes As Integer = 2048
@@ -29,8 +29,6 @@ Public Class UncompressedGzipResponse
             If totalBytes > 0 Then
                 'write to stream if we got anything
                 output.Write(Buffer2k, 0, totalBytes)
-                Dim s = Encoding.ASCII.GetString(Buffer2k)
-                s &= ""
                 System.Windows.Forms.Application.DoEvents()
             End If
         Loop
@@ -43,10 +41,10 @@ Public Class UncompressedGzipResponse
 
     Public Overrides Property ContentType() As String
         Get
-            Return Me.cCompressedGzipResponse.ContentType
+            Return Me.m_CompressedGzipResponse.ContentType
         End Get
         Set(ByVal value As String)
-            Me.cCompressedGzipResponse.ContentType = value
+            Me.m_CompressedGzipResponse.ContentType = value
         End Set
     End Property
 
@@ -56,13 +54,13 @@ Public Class UncompressedGzipResponse
             Return -1
         End Get
         Set(ByVal value As Long)
-            Me.cCompressedGzipResponse.ContentLength = value
+            Me.m_CompressedGzipResponse.ContentLength = value
         End Set
     End Property
 
     Public Overrides ReadOnly Property Headers() As System.Net.WebHeaderCollection
         Get
-            Return Me.cCompressedGzipResponse.Headers
+            Return Me.m_CompressedGzipResponse.Headers
         End Get
     End Property
 

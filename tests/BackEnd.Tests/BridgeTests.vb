@@ -131,7 +131,7 @@ Public Class BridgeTests
             bridge.Send("TERMINATE")
             Assert.True(Bridge.WaitFor(Function() Not bridge.Running))
             Assert.Equal("SetDataFeedhwnd 0", bridge.Calls().Last())
-            Assert.False(CBool(bridge.Read("EVTEDORDataFeed", "m_APIAdapterObj", "ThreadInifniteLoop")))
+            Assert.False(CBool(bridge.Read("EVTEDORDataFeed", "m_APIAdapterObj", "ThreadInfiniteLoop")))
         End Using
     End Sub
 End Class
