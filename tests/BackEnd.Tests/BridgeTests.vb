@@ -76,8 +76,8 @@ Public Class BridgeTests
             Assert.Equal({45.51, 45.46, 45.56, 45.52}, bars.Take(4).Select(Function(row) row(1)))
             Assert.Equal({0, 0, 0, 110}, bars.Take(4).Select(Function(row) row(2)))
             Assert.Contains("UpdatePercent 100", calls)
-            Assert.Equal("101", CType(bridge.Read("EVTEDORDataFeed", "Maper"), Hashtable)("COMI"))
-            Assert.Equal("COMI@EGX", CType(bridge.Read("EVTEDORDataFeed", "maper2"), Hashtable)(101))
+            Assert.Equal("101", CType(bridge.Read("EVTEDORDataFeed", "TickerIdsBySymbol"), Hashtable)("COMI"))
+            Assert.Equal("COMI@EGX", CType(bridge.Read("EVTEDORDataFeed", "SymbolsByTickerId"), Hashtable)(101))
             Assert.True(Bridge.WaitFor(Function() Rows(bridge.Calls(), "COMI").Any()))
         End Using
     End Sub

@@ -25,13 +25,13 @@ Public Class DataFeedProvider
 #Region "Events"
     Public Event NSTTerminate()
     Public Event MDFConnected()
-    Public Event MDFDisconected()
+    Public Event MDFDisconnected()
 #End Region
 
 #Region "Data Members"
     Public HtPlayingSymbol As New Hashtable
-    Public Maper As New Hashtable
-    Public maper2 As New Hashtable
+    Public TickerIdsBySymbol As New Hashtable
+    Public SymbolsByTickerId As New Hashtable
     ''' <summary>
     ''' Sent as tstamp on each poll. It is replaced by the leading number of each response's first
     ''' line.
@@ -134,8 +134,8 @@ Public Class DataFeedProvider
         Me.StreamAvailable = True
     End Sub
 
-    Private Sub OnMDFDisconected() Handles m_MDFAdapter.Disconnected
-        RaiseEvent MDFDisconected()
+    Private Sub OnMDFDisconnected() Handles m_MDFAdapter.Disconnected
+        RaiseEvent MDFDisconnected()
         Me.StreamAvailable = False
     End Sub
 
@@ -256,7 +256,7 @@ Public Class DataFeedProvider
                 ' The handle is unregistered before disconnecting and raising NSTTerminate.
                 SetDataFeedhwnd(0)
 
-                Dim bln As Boolean = Me.m_APIAdapterObj.DisConnect
+                Me.m_APIAdapterObj.DisConnect()
 
                 RaiseEvent NSTTerminate()
 
@@ -298,7 +298,7 @@ Public Class DataFeedProvider
 
                     If symbolPriceFound Then
 
-                        Dim foundt As Boolean = Me.WorkingList.Remove(foundItbySymbolMarketAndPrice)
+                        Me.WorkingList.Remove(foundItbySymbolMarketAndPrice)
                         Logger.Instance.TraceData(TraceEventType.Verbose, "Host no longer needs ticker: {0}, Price: {1}, deleted from list. Remaining WorkingList.count: {2}", foundItbySymbolMarketAndPrice.TickerSymbol, foundItbySymbolMarketAndPrice.SymbolLastPrice, Me.WorkingList.Count)
                     Else
                         Logger.Instance.TraceData(TraceEventType.Critical, "Host symbol no longer needs ticker: {0}, Price: {1}, but not found in WorkingList - WorkingList.count: {2}", symbol, price, Me.WorkingList.Count)
@@ -309,12 +309,12 @@ Public Class DataFeedProvider
                 ' The symbol leaves the stream watchlist only when no other entry for it remains.
                 If symbolCount <= 1 Then
                     Logger.Instance.TraceData(TraceEventType.Verbose, "Removing last symbol: {0} on this axis. Total Symbol count was {1} (should be only 1)", symbol, symbolCount)
-                    Dim retBool As Boolean = Me.m_MDFAdapter.RemoveSymbolFromWatchList(symbol)
+                    Me.m_MDFAdapter.RemoveSymbolFromWatchList(symbol)
                     ' Dropping the volume baseline means the symbol's next stream message, after
                     ' it is added again, only sets a new baseline.
                     SyncLock Me.counterDict
                         If Me.counterDict.ContainsKey(symbol) Then
-                            Dim remBool As Boolean = counterDict.Remove(symbol)
+                            counterDict.Remove(symbol)
                         End If
                     End SyncLock
 
@@ -371,7 +371,7 @@ Public Class DataFeedProvider
 
                     Dim NumDays As Integer
                     Dim tdform As Date = DateTime.Today
-                    Dim tdto As Date = CDate(CStr(tickerTimeStamp))
+                    Dim tdto As Date = tickerTimeStamp
 
                     ' Counts calendar days from the ticker date to today, inclusive. Example: a
                     ' ticker dated two days ago gives 3, and a ticker dated today gives 1.
@@ -411,23 +411,23 @@ Public Class DataFeedProvider
 
                     ' The symbol is subscribed after its history is written. Its first stream
                     ' message only sets the volume baseline.
-                    Dim blnAdded As Boolean = Me.m_MDFAdapter.AddSymbolToWatchList(symbol, "")
+                    Me.m_MDFAdapter.AddSymbolToWatchList(symbol, "")
 
                     Console.WriteLine("AddSymbolToWatchList")
                     Logger.Instance.TraceData(TraceEventType.Information, "Request to add ticker to watchlist {0} on market {1}", symbol, market)
                     Dim tickerID As String = TickerInfo.GetTickerInfo.GetTickerID(market, symbol)
                     Console.WriteLine("TickerID=" & tickerID)
 
-                    ' HtPlayingSymbol counts adds per symbol. Maper maps symbol to ticker id, and
-                    ' maper2 maps the numeric id to "symbol@market" for HTTP rows. A duplicate Add
-                    ' throws and is swallowed, so the first mapping stays.
+                    ' HtPlayingSymbol counts adds per symbol. TickerIdsBySymbol maps symbol to ticker
+                    ' id, and SymbolsByTickerId maps the numeric id to "symbol@market" for HTTP rows.
+                    ' A duplicate Add throws and is swallowed, so the first mapping stays.
                     If HtPlayingSymbol.ContainsKey(symbol) Then
                         HtPlayingSymbol(symbol) += 1
                     Else
                         HtPlayingSymbol.Add(symbol, 1)
                         Try
-                            Maper.Add(symbol, tickerID)
-                            maper2.Add(CInt(tickerID), symbol & "@" & market)
+                            TickerIdsBySymbol.Add(symbol, tickerID)
+                            SymbolsByTickerId.Add(CInt(tickerID), symbol & "@" & market)
 
                         Catch ex As Exception
                         End Try
@@ -460,7 +460,8 @@ Public Class DataFeedProvider
     End Function
 
     ''' <summary>
-    ''' Polls over HTTP only while the stream is reported down. The ticker ids come from Maper.
+    ''' Polls over HTTP only while the stream is reported down. The ticker ids come from
+    ''' TickerIdsBySymbol.
     ''' </summary>
     Public Sub HttpConnect()
 
@@ -471,7 +472,7 @@ Public Class DataFeedProvider
         Dim symbolPeriod As String
 
         Dim request As String
-        Dim strExtractTickerNamesOnly As String(), tickerMapping As String
+        Dim tickerMapping As String
         If Me.StreamAvailable = False Then
 
             Console.WriteLine("strResponse String is empty. Time to fetch data over HTTP")
@@ -486,10 +487,9 @@ Public Class DataFeedProvider
                     ' give "&tk=,101,205".
                     symbolPeriod &= "&tk="
 
-                    For Each strTickerMapping As String In Maper.Keys
+                    For Each strTickerMapping As String In TickerIdsBySymbol.Keys
                         Try
-                            strExtractTickerNamesOnly = strTickerMapping.Split("@"c)
-                            tickerMapping = CStr(Maper(strTickerMapping))
+                            tickerMapping = CStr(TickerIdsBySymbol(strTickerMapping))
                             symbolPeriod = symbolPeriod & "," & tickerMapping
 
                         Catch ex As Exception
@@ -541,7 +541,7 @@ Public Class DataFeedProvider
             ProcessHttpData(response)
         Catch ex As Exception
 
-            Dim MyResponse As MsgBoxResult = MsgBox(ex.ToString, MsgBoxStyle.OkOnly, Nothing)
+            MsgBox(ex.ToString, MsgBoxStyle.OkOnly, Nothing)
         End Try
 
     End Sub
@@ -551,13 +551,13 @@ Public Class DataFeedProvider
             Dim dataLines As String()
 
             dataLines = data.Split(ControlChars.Cr)
-            Dim str As Integer
+            Dim lineIndex As Integer
 
             HttpTimeStamp = CStr(Val(dataLines(0)))
 
             If dataLines.Length > 2 Then
-                For str = 2 To dataLines.Length - 1
-                    Dim MyArr As String() = dataLines(str).Split(","c)
+                For lineIndex = 2 To dataLines.Length - 1
+                    Dim MyArr As String() = dataLines(lineIndex).Split(","c)
 
                     Dim Lastclose As String
                     Dim Lastvol As String
@@ -586,17 +586,14 @@ Public Class DataFeedProvider
 
 
                             Dim arrSplit() As String
-                            Dim source As String
-
                             Dim tckprice As String
 
                             Dim DecPlace As Integer = 5
 
                             Dim tckid As String
-                            ' Field 0 is the numeric ticker id. An id missing from maper2 has no
-                            ' market part to take, so the row throws below and is skipped.
-                            tckid = CStr(maper2(CInt(MyArr(0))))
-                            source = tckid
+                            ' Field 0 is the numeric ticker id. An id missing from SymbolsByTickerId
+                            ' has no market part to take, so the row throws below and is skipped.
+                            tckid = CStr(SymbolsByTickerId(CInt(MyArr(0))))
 
 
                             Lastvol = FormatNumber(Val(MyArr(5)), DecPlace)
@@ -611,7 +608,6 @@ Public Class DataFeedProvider
                             lastVolume = CStr(CInt(MyArr(11)))
                             rawmsg = MyArr(15)
 
-                            timeticks = CStr(CInt(MyArr(12)))
                             timeticks = FormatNumber((CInt(MyArr(12))), 0)
                             LastSaleSize = FormatNumber((MyArr(13)), 0)
                             lastTime = FormatNumber(Val(MyArr(6)), DecPlace)
@@ -666,7 +662,7 @@ Public Class DataFeedProvider
 
                             System.Windows.Forms.Application.DoEvents()
                         Catch ex As Exception
-                            Logger.Instance.TraceData(TraceEventType.Error, "HTTP row skipped: {0} {1}", dataLines(str), ex.Message)
+                            Logger.Instance.TraceData(TraceEventType.Error, "HTTP row skipped: {0} {1}", dataLines(lineIndex), ex.Message)
                         End Try
                     End If
 
@@ -706,8 +702,8 @@ Public Class DataFeedProvider
         SymbolTimestamp = SymbolTimestamp - Me.m_APIAdapterObj.ZagServerTimeDifference
 
         ' Assumes the length is a multiple of 6. For example, 18 values give bars j = 0 to 2.
-        For j As Integer = 0 To CInt((HistDataArr.Length / 6) - 1)
-            currentArrayHistoryIndex = j * 6
+        For j As Integer = 0 To CInt((HistDataArr.Length / INTNUMOFCOL) - 1)
+            currentArrayHistoryIndex = j * INTNUMOFCOL
 
             HistoricalChartBarDate = HistDataArr(currentArrayHistoryIndex + 0)
             HistoricalChartBarPrice = HistDataArr(currentArrayHistoryIndex + 1)
@@ -730,37 +726,35 @@ Public Class DataFeedProvider
                     MsgBox(ex.Message, MsgBoxStyle.OkOnly, Nothing)
                 End Try
 
-                Dim RegIntVal As Integer
+                NSTSETVALUE(tickerKey, SymbolPrice, 1, HistoricalChartBarDate)
+                NSTSETVALUE(tickerKey, SymbolPrice, 2, HistoricalChartBarPrice)
+                NSTSETVALUE(tickerKey, SymbolPrice, 3, 0)
 
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 1, HistoricalChartBarDate)
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 2, HistoricalChartBarPrice)
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 3, 0)
-
-                RegIntVal = NSTCOMMITROW(tickerKey, SymbolPrice)
+                NSTCOMMITROW(tickerKey, SymbolPrice)
 
 
                 ' ------ LOW PRICE -----
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 1, HistoricalChartBarDate)
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 2, HistoricalChartBarLow)
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 3, 0)
+                NSTSETVALUE(tickerKey, SymbolPrice, 1, HistoricalChartBarDate)
+                NSTSETVALUE(tickerKey, SymbolPrice, 2, HistoricalChartBarLow)
+                NSTSETVALUE(tickerKey, SymbolPrice, 3, 0)
 
-                RegIntVal = NSTCOMMITROW(tickerKey, SymbolPrice)
+                NSTCOMMITROW(tickerKey, SymbolPrice)
 
 
                 ' ------ HIGH PRICE -----
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 1, HistoricalChartBarDate)
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 2, HistoricalChartBarHigh)
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 3, 0)
+                NSTSETVALUE(tickerKey, SymbolPrice, 1, HistoricalChartBarDate)
+                NSTSETVALUE(tickerKey, SymbolPrice, 2, HistoricalChartBarHigh)
+                NSTSETVALUE(tickerKey, SymbolPrice, 3, 0)
 
-                RegIntVal = NSTCOMMITROW(tickerKey, SymbolPrice)
+                NSTCOMMITROW(tickerKey, SymbolPrice)
 
                 ' ------ CLOSE PRICE -----
 
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 1, HistoricalChartBarDate)
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 2, HistoricalChartBarClose)
-                RegIntVal = NSTSETVALUE(tickerKey, SymbolPrice, 3, HistoricalChartBarVolume)
+                NSTSETVALUE(tickerKey, SymbolPrice, 1, HistoricalChartBarDate)
+                NSTSETVALUE(tickerKey, SymbolPrice, 2, HistoricalChartBarClose)
+                NSTSETVALUE(tickerKey, SymbolPrice, 3, HistoricalChartBarVolume)
 
-                RegIntVal = NSTCOMMITROW(tickerKey, SymbolPrice)
+                NSTCOMMITROW(tickerKey, SymbolPrice)
 
             Else
                 Logger.Instance.TraceData(TraceEventType.Information, "Error. HistoricalChartBarDate is older (Hist {0} is older than Symbol {1}), Set to begin at latest timestamp instead for compatibility", HistoricalChartBarDateTime.ToString("HH:mm:ss"), SymbolTimestamp.ToString("HH:mm:ss"))
@@ -787,10 +781,6 @@ Public Class DataFeedProvider
             For Each it As TickerDataItem In Me.WorkingList
                 Dim symbolTickerStr As String = aMDFArgsObj.Symbol
 
-                Dim lastTimeStamp As Object
-
-                lastTimeStamp = Me.m_APIAdapterObj.ZagServerTimeDifference
-
                 Dim symbolMDFTime As DateTime = aMDFArgsObj.ReceivedDateTime.AddMinutes(Me.m_APIAdapterObj.MDFDiff)
                 Dim symbolTimestampDouble As Double = symbolMDFTime.ToOADate
                 Dim Price As Double = aMDFArgsObj.CurrentPrice
@@ -815,10 +805,10 @@ Public Class DataFeedProvider
                 End Try
 
 
-                Dim RegIntVal As Integer = NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 1, symbolTimestampDouble)
-                RegIntVal = NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 2, Price)
-                RegIntVal = NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 3, volume)
-                RegIntVal = NSTCOMMITROW(symbolTickerStr, it.SymbolLastPrice)
+                NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 1, symbolTimestampDouble)
+                NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 2, Price)
+                NSTSETVALUE(symbolTickerStr, it.SymbolLastPrice, 3, volume)
+                NSTCOMMITROW(symbolTickerStr, it.SymbolLastPrice)
 
                 Logger.Instance.TraceData(TraceEventType.Information, "Exiting 'for each TickerDataItem Case in WorkingList..' {0}", Me.exitRequested.ToString)
 
@@ -844,18 +834,17 @@ Public Class DataFeedProvider
 
 
         ' Update the Chart.
-        Dim ret As Integer
         Dim i As Integer
 
         Try
             ' Tried twice. A second failure is logged and rethrown to the caller.
-            ret = NSTSETUPDATA(_TickerKey, _TickerType, _TickerPrice, _TickerViewDataCollection.Count, _TickerTextDescriber, _TickerPointDatetime)
+            NSTSETUPDATA(_TickerKey, _TickerType, _TickerPrice, _TickerViewDataCollection.Count, _TickerTextDescriber, _TickerPointDatetime)
         Catch ex As Exception
 
             Logger.Instance.TraceData(TraceEventType.Error, "Error on NSTSETUPDATA: {0}", ex.ToString)
 
             Try
-                ret = NSTSETUPDATA(_TickerKey, _TickerType, _TickerPrice, _TickerViewDataCollection.Count, _TickerTextDescriber, _TickerPointDatetime)
+                NSTSETUPDATA(_TickerKey, _TickerType, _TickerPrice, _TickerViewDataCollection.Count, _TickerTextDescriber, _TickerPointDatetime)
             Catch ex1 As Exception
                 Logger.Instance.TraceData(TraceEventType.Critical, "Error on NSTSETUPDATA retry: {0}", ex1.ToString)
                 Throw ex1
@@ -865,7 +854,7 @@ Public Class DataFeedProvider
 
         ' Collection indexing starts at 1, which also numbers the label columns.
         For i = 1 To _TickerViewDataCollection.Count
-            ret = NSTSETLABEL(_TickerKey, _TickerPrice, i, CStr(_TickerViewDataCollection(i)))
+            NSTSETLABEL(_TickerKey, _TickerPrice, i, CStr(_TickerViewDataCollection(i)))
         Next i
 
     End Sub

@@ -40,7 +40,7 @@ Public Class Form1
                     Dim outFile = spl(1)
                     If outFile.IndexOf(""""c) < 0 AndAlso Not outFile.EndsWith("\") Then
                         Dim arguments = "https://updates.example/development/Setup/publish.htm? -outfile """ + IO.Path.GetFileName(outFile) + """"
-                        Dim updateProcess = Process.Start("wget", arguments)
+                        Process.Start("wget", arguments)
                     End If
 
                 End If
@@ -57,7 +57,7 @@ Public Class Form1
         TrayIcon.Text = "MDF Connected"
         Application.DoEvents()
     End Sub
-    Private Sub MDFDisconected() Handles EVTEDORDataFeed.MDFDisconected
+    Private Sub MDFDisconnected() Handles EVTEDORDataFeed.MDFDisconnected
         TrayIcon.Icon = IconResources.Diconnect
         TrayIcon.Text = "MDF Disconnected"
         Application.DoEvents()
