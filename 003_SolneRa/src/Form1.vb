@@ -11,11 +11,11 @@ Public Class Form1
     Dim myFont As Font
     Dim arrSS() As String = {"Verisign", "Thawte"}
     Dim storeP As String
-    Dim mytooltip As Boolean = False
-    Dim flagcertload As Boolean
-    Dim certstorefinal As String = ""
-    Dim certstorefinaleB As String = ""
-    Dim clickCertURL As String = "http://taltalor.com/Getobexcerttropo.html"
+    Dim hasWebsite As Boolean = False
+    Dim noConfigLoaded As Boolean
+    Dim installConfigFile As String = ""
+    Dim traderConfigFile As String = ""
+    Dim websiteURL As String = "http://taltalor.com/Getobexcerttropo.html"
     Dim loadCert As Boolean = True
     ''' <summary>
     ''' Rows from MKT.dat: name, server IP, port and website address.
@@ -30,7 +30,7 @@ Public Class Form1
     ''' <summary>
     ''' True while a verification fills the MDF boxes.
     ''' </summary>
-    Public isVervyfromMyside As Boolean
+    Public filledByVerification As Boolean
     ''' <summary>
     ''' Maps a market id to its title. FillMKTs fills it, and it is never cleared.
     ''' </summary>
@@ -70,12 +70,12 @@ Public Class Form1
                 ' fire while fields are filled do not show "Click button". Form1_Shown sets it
                 ' True.
                 firstload = False
-                flagcertload = False
+                noConfigLoaded = False
                 Dim xmlproviders As New XmlDocument
                 Try
                     Dim configurationfile As String = Environment.GetEnvironmentVariable("localappdata") & "\Zag\SolneRa\SolneRa.config"
                     Dim strconfig As String = ""
-                    Dim pathsplitypr As String = ""
+                    Dim bridgeServerEntry As String = ""
                     If File.Exists(configurationfile) Then
                         strconfig = File.ReadAllText(configurationfile)
                     Else
@@ -83,21 +83,21 @@ Public Class Form1
                         ' message is shown as well.
                         MsgBox("Missing Zago.exe.config file in application directory! ", MsgBoxStyle.Exclamation)
                     End If
-                    pathsplitypr = ""
+                    bridgeServerEntry = ""
                     If strconfig.Contains("BridgeServer") Then
                         ' The value is the text after the first "BridgeServer" up to the next
                         ' "</". For "<BridgeServer>C:\x</BridgeServer>" the result is ">C:\x",
                         ' including the closing bracket of the opening tag.
-                        pathsplitypr = Split(Split(strconfig, "BridgeServer")(1), "</")(0)
+                        bridgeServerEntry = Split(Split(strconfig, "BridgeServer")(1), "</")(0)
                     Else
                         MsgBox("Missing entry in traderconfiguration file", MsgBoxStyle.OkOnly)
                     End If
 
-                    Dim pr As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+                    Dim programFolder As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
                     ' CodeBase is a URI, so the directory name starts with "file:\", and the split
                     ' strips that prefix. A path without the prefix throws here and goes to the
                     ' catch.
-                    pr = Split(pr, "file:\")(1)
+                    programFolder = Split(programFolder, "file:\")(1)
                 Catch ex As Exception
                     MsgBox("error loading default providers list " & ex.ToString)
                 End Try
@@ -108,58 +108,58 @@ Public Class Form1
                 Me.txtMDFServerPort.ContextMenuStrip = contextM
                 Me.txteBPortNumber.ContextMenuStrip = contextM
 
-                Dim imageeBr As String = GeteBRImage()
-                Dim imageMDFImage As String = GetMDFImage()
+                Dim folderPart As String = GetTraderConfigFolder()
+                Dim filePart As String = GetConfigFolder()
                 ' Both parts must be present. If not, loading stops with the fields empty, and the
-                ' window stays open because flagcertload is still False.
-                If imageeBr <> "" And imageMDFImage <> "" And imageeBr <> Nothing And imageMDFImage <> Nothing Then
-                    certstorefinal = imageeBr & "\" & imageMDFImage
+                ' window stays open because noConfigLoaded is still False.
+                If folderPart <> "" And filePart <> "" And folderPart <> Nothing And filePart <> Nothing Then
+                    installConfigFile = folderPart & "\" & filePart
                 Else
                     MsgBox("Problems with TaltaLor installation directory on registry entry !! Please contact administrator!!!", MsgBoxStyle.Exclamation)
                     Exit Sub
                 End If
 
-                imageeBr = GeteBRconfigXML()
-                imageMDFImage = GetMDFconfigXML()
-                If imageeBr <> "" And imageMDFImage <> "" Then
-                    certstorefinaleB = imageeBr & "\" & imageMDFImage
+                folderPart = GeteBRconfigXML()
+                filePart = GetMDFconfigXML()
+                If folderPart <> "" And filePart <> "" Then
+                    traderConfigFile = folderPart & "\" & filePart
                 Else
                     MsgBox("Problems with TaltaLor configuration directory on registry entry !! Please contact administrator!!!", MsgBoxStyle.Exclamation)
                     Exit Sub
                 End If
-                If certstorefinal <> "" And certstorefinal <> Nothing Then
-                    xmlproviders.Load(certstorefinal)
+                If installConfigFile <> "" And installConfigFile <> Nothing Then
+                    xmlproviders.Load(installConfigFile)
                 Else
-                    If certstorefinaleB <> "" And certstorefinaleB <> Nothing Then
-                        xmlproviders.Load(certstorefinaleB)
+                    If traderConfigFile <> "" And traderConfigFile <> Nothing Then
+                        xmlproviders.Load(traderConfigFile)
                     Else
                         MsgBox("Problems with TaltaLor installation directory on eBrExch registry entry !! Please contact administrator!!!")
-                        flagcertload = True
+                        noConfigLoaded = True
                     End If
                 End If
 
                 Dim listNode As XmlElement
-                If Not flagcertload Then
+                If Not noConfigLoaded Then
                     ' Every startup child other than "administrator" must have a "key" attribute
                     ' and keep its value in the second attribute. ApplySettings reads the key by
                     ' position 0, so the key must also be the first attribute.
                     listNode = xmlproviders.DocumentElement.Item("startup")
                     For i = 0 To listNode.ChildNodes.Count - 1
                         If listNode.ChildNodes(i).Name <> "administrator" Then
-                            Dim typeval As String = listNode.ChildNodes(i).Attributes("key").Value
-                            If typeval = "eBServerURL" Then
+                            Dim settingKey As String = listNode.ChildNodes(i).Attributes("key").Value
+                            If settingKey = "eBServerURL" Then
                                 txteBServerIP.Text = listNode.ChildNodes(i).Attributes(1).Value
-                            ElseIf typeval = "eBServerUser" Then
+                            ElseIf settingKey = "eBServerUser" Then
                                 txteBUserName.Text = listNode.ChildNodes(i).Attributes(1).Value
-                            ElseIf typeval = "eBServerPassword" Then
+                            ElseIf settingKey = "eBServerPassword" Then
                                 txteBPassword.Text = listNode.ChildNodes(i).Attributes(1).Value
-                            ElseIf typeval = "eBServerPort" Then
+                            ElseIf settingKey = "eBServerPort" Then
                                 txteBPortNumber.Text = listNode.ChildNodes(i).Attributes(1).Value
                             End If
                         End If
                     Next
 
-                    If certstorefinal <> "" Then
+                    If installConfigFile <> "" Then
                         listNode = xmlproviders.DocumentElement.Item("replaytestsheets")
 
                         For i = 0 To listNode.ChildNodes.Count - 1
@@ -214,10 +214,10 @@ Public Class Form1
                         Next
                     End If
 
-                    If certstorefinaleB <> "" Then
+                    If traderConfigFile <> "" Then
                         ' The same document object is reloaded with the second file, which
                         ' replaces the first file's content.
-                        xmlproviders.Load(certstorefinaleB)
+                        xmlproviders.Load(traderConfigFile)
                         listNode = xmlproviders.DocumentElement.Item("startup")
                         For i = 0 To listNode.ChildNodes.Count - 1
                             If listNode.ChildNodes(i).Name <> "administrator" Then
@@ -246,9 +246,9 @@ Public Class Form1
 
     Private Sub Form1_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
         Try
-            ' flagcertload is set when no configuration file could be loaded. In that case the
+            ' noConfigLoaded is set when no configuration file could be loaded. In that case the
             ' application closes as soon as the window appears.
-            If flagcertload Then
+            If noConfigLoaded Then
                 System.Windows.Forms.Application.Exit()
             End If
             firstload = True
@@ -258,22 +258,22 @@ Public Class Form1
         End Try
     End Sub
 
-    Private Function GeteBRImage()
+    Private Function GetTraderConfigFolder()
         Try
             ' With no command-line folder, the registry value is used. The program-files path is
             ' the default when the value is absent.
             If existsettingpath = "" Then
                 Dim eBr As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\Zag\Tech\TaltaLor\BridgeServer", False)
-                Dim somevalue As String = eBr.GetValue("TraderConfigFolder", "C:\Program Files\Zag\TaltaLor")
+                Dim registryValue As String = eBr.GetValue("TraderConfigFolder", "C:\Program Files\Zag\TaltaLor")
                 eBr.Close()
-                GeteBRImage = somevalue
+                GetTraderConfigFolder = registryValue
             Else
-                GeteBRImage = existsettingpath & "\"
+                GetTraderConfigFolder = existsettingpath & "\"
             End If
 
 
-            If GeteBRImage = "" Or GeteBRImage = "" Then
-                GeteBRImage = System.Windows.Forms.Application.StartupPath & "\"
+            If GetTraderConfigFolder = "" Or GetTraderConfigFolder = "" Then
+                GetTraderConfigFolder = System.Windows.Forms.Application.StartupPath & "\"
             End If
         Catch ex As Exception
             ' When the key is missing, OpenSubKey returns Nothing and GetValue throws. The empty
@@ -287,9 +287,9 @@ Public Class Form1
         Try
             If existsettingpath = "" Then
                 Dim eBr As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\WOW6432Node\\Zag\Tech\TaltaLor\BridgeServer", False)
-                Dim somevalue As String = eBr.GetValue("TraderConfigFolder", "C:\Program Files\Zag\TaltaLor\TaltaLorBridgeServer.xml")
+                Dim registryValue As String = eBr.GetValue("TraderConfigFolder", "C:\Program Files\Zag\TaltaLor\TaltaLorBridgeServer.xml")
                 eBr.Close()
-                GeteBRconfigXML = somevalue
+                GeteBRconfigXML = registryValue
             Else
                 GeteBRconfigXML = existsettingpath & "\TaltaLorBridgeServer.xml"
             End If
@@ -298,7 +298,7 @@ Public Class Form1
                 GeteBRconfigXML = System.Windows.Forms.Application.StartupPath & "\TaltaLorBridgeServer.xml"
             End If
         Catch ex As Exception
-            ' As in GeteBRImage, a missing key returns "", which stops Form1_Load.
+            ' As in GetTraderConfigFolder, a missing key returns "", which stops Form1_Load.
             MsgBox("error reading eBr registry HKEY_LOCAL_MACHINE\SOFTWARE\TelreRex\eBrExch", MsgBoxStyle.Exclamation)
             Return ""
         End Try
@@ -317,10 +317,10 @@ Public Class Form1
 
     Private Sub txteBPortNumber_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txteBPortNumber.KeyPress
         Try
-            Dim chcAsc = Asc(e.KeyChar)
+            Dim charCode = Asc(e.KeyChar)
             ' Only the digits 0 to 9 (codes 48 to 57) and backspace (code 8) get through. Every
             ' other typed character is discarded.
-            If (chcAsc < 48 Or chcAsc > 57) And chcAsc <> 8 Then
+            If (charCode < 48 Or charCode > 57) And charCode <> 8 Then
                 e.Handled = True
             End If
         Catch ex As Exception
@@ -422,9 +422,9 @@ Public Class Form1
     End Sub
 
     Private Sub rdoLoadeBAutomaticSettings_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdoLoadeBAutomaticSettings.CheckedChanged
-        Dim fromafile As String
+        Dim fileText As String
         Dim x As Integer
-        Dim listarray() As String
+        Dim fileLines() As String
         Try
             If Me.rdoLoadeBAutomaticSettings.Checked Then
                 If loadCert = True Then
@@ -434,11 +434,11 @@ Public Class Form1
                     Me.rdoCustomizeeBSettings.Checked = True
                     MsgBox("Error please enter manually the eB servers settings!", MsgBoxStyle.Exclamation)
                 ElseIf mkts Is Nothing Then
-                    fromafile = System.IO.File.ReadAllText("MKT.dat")
-                    listarray = Split(fromafile, vbNewLine)
+                    fileText = System.IO.File.ReadAllText("MKT.dat")
+                    fileLines = Split(fileText, vbNewLine)
                     x = 0
-                    For i = 0 To listarray.Length - 1
-                        If (listarray(i) <> "</" And Split(listarray(i), ",").Length > 1) Then
+                    For i = 0 To fileLines.Length - 1
+                        If (fileLines(i) <> "</" And Split(fileLines(i), ",").Length > 1) Then
                             x = x + 1
                         End If
                     Next
@@ -451,7 +451,7 @@ Public Class Form1
                     ' address in fields 0 to 3.
                     For i = 0 To x
 
-                        mkts(i) = Split(listarray(i), ",")
+                        mkts(i) = Split(fileLines(i), ",")
                         Me.cmboSelecteBServer.Items.Add(mkts(i)(0))
                     Next
                 End If
@@ -488,8 +488,8 @@ Public Class Form1
 
     Private Sub txtMDFServerPort_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtMDFServerPort.KeyPress
         Try
-            Dim chcAsc = Asc(e.KeyChar)
-            If (chcAsc < 48 Or chcAsc > 57) And chcAsc <> 8 Then
+            Dim charCode = Asc(e.KeyChar)
+            If (charCode < 48 Or charCode > 57) And charCode <> 8 Then
                 e.Handled = True
             End If
         Catch ex As Exception
@@ -501,15 +501,15 @@ Public Class Form1
     Private Sub txtMDFServerIP_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtMDFServerIP.KeyDown
         ' Typing in the IP box marks the following changes as the operator's own, so TextChanged
         ' again requires a new MDF verification.
-        isVervyfromMyside = False
+        filledByVerification = False
     End Sub
     Private Sub txtMDFServerIP_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtMDFServerIP.KeyUp
-        isVervyfromMyside = False
+        filledByVerification = False
     End Sub
 
     Private Sub txtMDFServerIP_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtMDFServerIP.TextChanged
         Try
-            If Not Me.isVervyfromMyside Then
+            If Not Me.filledByVerification Then
                 Me.btnVerifyMDFSettings.Enabled = True
                 Me.btnApply.Enabled = False
                 Me.btnOK.Enabled = Me.btnApply.Enabled
@@ -529,12 +529,12 @@ Public Class Form1
             Dim selectedeBServer = Me.cmboSelecteBServer.SelectedIndex
 
             ' based on selected eb , load the value in text boxes
-            clickCertURL = mkts(selectedeBServer)(3)
+            websiteURL = mkts(selectedeBServer)(3)
             ' A field longer than three characters counts as a website address: the label is
             ' underlined in blue, and clicking it opens the address. Shorter values show plain
             ' text with no link.
-            If clickCertURL.Length > 3 Then
-                mytooltip = True
+            If websiteURL.Length > 3 Then
+                hasWebsite = True
                 Dim oldFont As Font = myFont
                 myFont = New Font(lblViewWebsite.Font, FontStyle.Underline)
                 Me.lblViewWebsite.Font = myFont
@@ -542,7 +542,7 @@ Public Class Form1
                 Me.lblViewWebsite.ForeColor = Color.Blue
 
             Else
-                mytooltip = False
+                hasWebsite = False
                 Dim oldFont As Font = myFont
                 myFont = New Font(lblViewWebsite.Font, FontStyle.Regular)
                 Me.lblViewWebsite.Font = myFont
@@ -617,7 +617,7 @@ Public Class Form1
             ' Success is not judged here; the result arrives through the MDFAuthenticationSucceed
             ' event. mdfConfig is filled only by a successful exchange verification.
             Me.MDFServer = AdapterFactory.GetMDFAdapter(False)
-            Dim isMDFInit = MDFServer.Initialize(Me.mdfConfig)
+            MDFServer.Initialize(Me.mdfConfig)
             MDFServer.Authenticate()
             Me.lblMDFVerificationNotification.Text = "Finished"
         Catch ex As Exception
@@ -640,22 +640,22 @@ Public Class Form1
             ' This flag is set before the MDF boxes are filled below, so their TextChanged
             ' handlers do not re-enable MDF verification or disable saving. Only key events in the
             ' MDF IP box clear it again.
-            Me.isVervyfromMyside = True
+            Me.filledByVerification = True
 
-            Dim x As ISystemAdapter
-            x = AdapterFactory.GetSystemInstance
+            Dim adapter As ISystemAdapter
+            adapter = AdapterFactory.GetSystemInstance
 
 
-            x.UserName = Me.txteBUserName.Text
-            x.Password = Me.txteBPassword.Text
-            x.ServerIP = Me.txteBServerIP.Text
-            x.ServerPort = Me.txteBPortNumber.Text
-            x.UserType = "MARKETDATA"
-            If x.Connect <> "0" Then
-                Me.mdfConfig = x.GetMDFAdapterSettings
-                Dim activeMkts As Object = x.GetMarketData
+            adapter.UserName = Me.txteBUserName.Text
+            adapter.Password = Me.txteBPassword.Text
+            adapter.ServerIP = Me.txteBServerIP.Text
+            adapter.ServerPort = Me.txteBPortNumber.Text
+            adapter.UserType = "MARKETDATA"
+            If adapter.Connect <> "0" Then
+                Me.mdfConfig = adapter.GetMDFAdapterSettings
+                Dim activeMkts As String = adapter.GetMarketData
 
-                Me.FillMKTs(x.GetTickersData, CStr(activeMkts))
+                Me.FillMKTs(adapter.GetTickersData, activeMkts)
                 Me.txtMDFServerIP.Text = Me.mdfConfig.ServerURL
                 Me.txtMDFServerPort.Text = Me.mdfConfig.ServerPort
                 ' The MDF credentials are copied from the exchange credentials rather than entered
@@ -682,7 +682,6 @@ Public Class Form1
             MsgBox("Failed to connect to the dowron eBr server! Please correct the configuration and test connection again!", MsgBoxStyle.Exclamation)
             Me.lbleBVerificationNotification.Text = "Click button"
         Catch ex As Exception
-            Dim msg As String = String.Format("error in process of verifying eB settings {0}", ex.StackTrace)
             MsgBox(ex.Message & ex.StackTrace, MsgBoxStyle.OkOnly)
         End Try
     End Sub
@@ -698,30 +697,30 @@ Public Class Form1
             Dim listNode As XmlElement
             ' The install-folder file receives all eight connection values and both logging flags.
             ' The second file receives only the four exchange values.
-            If certstorefinal <> "" And certstorefinal <> Nothing Then
-                myDoc.Load(certstorefinal)
+            If installConfigFile <> "" And installConfigFile <> Nothing Then
+                myDoc.Load(installConfigFile)
                 listNode = myDoc.DocumentElement.Item("startup")
 
                 For i = 0 To listNode.ChildNodes.Count - 1
                     If listNode.ChildNodes(i).Name <> "administrator" Then
                         ' The key is read by position, so it must be the first attribute of each
                         ' startup entry.
-                        Dim typeval As String = listNode.ChildNodes(i).Attributes.Item(0).Value
-                        If typeval = "eBServerURL" Then
+                        Dim settingKey As String = listNode.ChildNodes(i).Attributes.Item(0).Value
+                        If settingKey = "eBServerURL" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txteBServerIP.Text
-                        ElseIf typeval = "eBServerUser" Then
+                        ElseIf settingKey = "eBServerUser" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txteBUserName.Text
-                        ElseIf typeval = "eBServerPassword" Then
+                        ElseIf settingKey = "eBServerPassword" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txteBPassword.Text
-                        ElseIf typeval = "eBServerPort" Then
+                        ElseIf settingKey = "eBServerPort" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txteBPortNumber.Text
-                        ElseIf typeval = "BridgeServerIP" Then
+                        ElseIf settingKey = "BridgeServerIP" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txtMDFServerIP.Text
-                        ElseIf typeval = "BridgeServerPort" Then
+                        ElseIf settingKey = "BridgeServerPort" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txtMDFServerPort.Text
-                        ElseIf typeval = "BridgeServerUser" Then
+                        ElseIf settingKey = "BridgeServerUser" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txtMDFUserName.Text
-                        ElseIf typeval = "BridgeServerPassword" Then
+                        ElseIf settingKey = "BridgeServerPassword" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txtMDFPassword.Text
                         End If
                     End If
@@ -760,32 +759,32 @@ Public Class Form1
 
                 Next
 
-                myDoc.Save(certstorefinal)
+                myDoc.Save(installConfigFile)
             End If
 
 
             ' Load replaces the document content, so these edits start from the second file as it
             ' is stored.
-            If certstorefinaleB <> "" Then
-                myDoc.Load(certstorefinaleB)
+            If traderConfigFile <> "" Then
+                myDoc.Load(traderConfigFile)
                 listNode = myDoc.DocumentElement.Item("startup")
 
                 For i = 0 To listNode.ChildNodes.Count - 1
                     If listNode.ChildNodes(i).Name <> "administrator" Then
-                        Dim typeval As String = listNode.ChildNodes(i).Attributes.Item(0).Value
-                        If typeval = "eBServerURL" Then
+                        Dim settingKey As String = listNode.ChildNodes(i).Attributes.Item(0).Value
+                        If settingKey = "eBServerURL" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txteBServerIP.Text
-                        ElseIf typeval = "eBServerUser" Then
+                        ElseIf settingKey = "eBServerUser" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txteBUserName.Text
-                        ElseIf typeval = "eBServerPassword" Then
+                        ElseIf settingKey = "eBServerPassword" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txteBPassword.Text
-                        ElseIf typeval = "eBServerPort" Then
+                        ElseIf settingKey = "eBServerPort" Then
                             listNode.ChildNodes(i).Attributes(1).Value = Me.txteBPortNumber.Text
                         End If
                     End If
 
                 Next
-                myDoc.Save(certstorefinaleB)
+                myDoc.Save(traderConfigFile)
             End If
             MsgBox("Settings saved")
             Return True
@@ -840,9 +839,9 @@ Public Class Form1
         End Try
     End Sub
 
-    Private Sub cmboSelecteBServer_MouseHover(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblViewWebsite.MouseEnter
+    Private Sub lblViewWebsite_MouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblViewWebsite.MouseEnter
         Try
-            If mytooltip = True Then
+            If hasWebsite = True Then
                 ToolTip1.SetToolTip(lblViewWebsite, mkts(Me.cmboSelecteBServer.SelectedIndex)(3))
                 Me.Cursor = Cursors.Hand
             Else
@@ -858,9 +857,9 @@ Public Class Form1
         End Try
     End Sub
 
-    Private Sub cmboSelecteBServer_MouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblViewWebsite.MouseHover
+    Private Sub lblViewWebsite_MouseHover(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblViewWebsite.MouseHover
         Try
-            If mytooltip = True Then
+            If hasWebsite = True Then
                 Me.Cursor = Cursors.Hand
             End If
         Catch ex As Exception
@@ -868,9 +867,9 @@ Public Class Form1
             MsgBox(msg, MsgBoxStyle.Exclamation)
         End Try
     End Sub
-    Private Sub cmboSelecteBServer_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblViewWebsite.MouseLeave
+    Private Sub lblViewWebsite_MouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblViewWebsite.MouseLeave
         Try
-            If mytooltip = True Then
+            If hasWebsite = True Then
                 Me.Cursor = Cursors.Arrow
             End If
         Catch ex As Exception
@@ -881,10 +880,10 @@ Public Class Form1
 
     Private Sub lblViewWebsite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblViewWebsite.Click
         Try
-            If mytooltip = True Then
+            If hasWebsite = True Then
                 ' Process.Start with an address opens it in the default handler, usually the
                 ' browser.
-                System.Diagnostics.Process.Start(clickCertURL)
+                System.Diagnostics.Process.Start(websiteURL)
             End If
         Catch ex As Exception
             Dim msg As String = String.Format("error in opening eBdown connection {0}", ex.ToString)
@@ -894,7 +893,7 @@ Public Class Form1
 
     Private Sub txtMDFServerPort_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtMDFServerPort.TextChanged
         Try
-            If Me.isVervyfromMyside = True Then
+            If Me.filledByVerification = True Then
                 Exit Sub
             End If
             Me.btnVerifyMDFSettings.Enabled = True
@@ -995,10 +994,10 @@ Public Class Form1
                 System.IO.File.WriteAllText("TickersLast.dat", tickersData)
             Catch ex As Exception
             End Try
-            Dim basePath As String = GeteBRImage()
+            Dim basePath As String = GetTraderConfigFolder()
             ' The folder name is the ConfigFolder value up to its first dot, so "Main.xml" gives
             ' "Main". When the value is missing, the registry default "None" gives "None".
-            Dim folderName As String = Split(GetMDFImage(), ".")(0)
+            Dim folderName As String = Split(GetConfigFolder(), ".")(0)
             Dim dataFolder As String = Path.Combine(basePath, folderName)
             If Not Directory.Exists(dataFolder) Then
                 Directory.CreateDirectory(dataFolder)
@@ -1079,14 +1078,14 @@ Public Class Form1
     End Sub
 
 #Region "Loading providers certificates functions"
-    Private Function GetMDFImage()
+    Private Function GetConfigFolder()
         Try
             Dim eBr As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\Zag\Tech\TaltaLor\BridgeServer", False)
             ' A missing value yields "None", which still passes the non-empty checks in
             ' Form1_Load.
-            Dim somevalue As String = eBr.GetValue("ConfigFolder", "None")
+            Dim registryValue As String = eBr.GetValue("ConfigFolder", "None")
             eBr.Close()
-            Return somevalue
+            Return registryValue
         Catch ex As Exception
             MsgBox("error reading eBr registry HKEY_LOCAL_MACHINE\SOFTWARE\TelreRex\BridgeServer", MsgBoxStyle.Exclamation)
             Return ""
@@ -1096,9 +1095,9 @@ Public Class Form1
     Private Function GetMDFconfigXML()
         Try
             Dim eBr As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\\WOW6432Node\\Zag\Tech\TaltaLor\BridgeServer", False)
-            Dim somevalue As String = eBr.GetValue("ConfigFolder", "C:\Program Files\Zag\TaltaLor\Config")
+            Dim registryValue As String = eBr.GetValue("ConfigFolder", "C:\Program Files\Zag\TaltaLor\Config")
             eBr.Close()
-            Return somevalue
+            Return registryValue
         Catch ex As Exception
             MsgBox("error reading eBr registry HKEY_LOCAL_MACHINE\SOFTWARE\WOW6432Node\TelreRex\BridgeServer", MsgBoxStyle.Exclamation)
             Return ""
