@@ -73,6 +73,9 @@ class Handler(BaseHTTPRequestHandler):
         self.send_header("Content-Type", "text/plain")
         self.send_header("Content-Length", str(len(data)))
         self.send_header("Connection", "close")
+        # Clients reach this server as their proxy, and Mono reads this header to know that the
+        # connection is not kept; without it, now and then a request went out on a closed one.
+        self.send_header("Proxy-Connection", "close")
         if cookie:
             self.send_header("Set-Cookie", "PHPSESSID=%s; path=/" % cookie)
         self.end_headers()
