@@ -794,6 +794,7 @@ Public Class Form1
             ' the second, and "Settings saved" is not shown. The False result keeps the window open
             ' and the save buttons enabled.
             MsgBox("error loading configuration file to update the list", MsgBoxStyle.Exclamation)
+            Return False
         End Try
 
 

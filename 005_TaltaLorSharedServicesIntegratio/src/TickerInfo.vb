@@ -166,7 +166,8 @@ Public Class TickerInfo
                 If TickerSymbol = "0" Then Return TickerSymbol
             Else
                 If m_SqlTickerIDsTableName.Length Then
-                    ' In SQL mode this matches Symbol or SymbolAlias, as GetTickerID does, and returns the Symbol.
+                    ' In SQL mode this matches Symbol or SymbolAlias, as GetTickerID does, and
+                    ' returns the Symbol.
                     Dim SqlComString As String = "SELECT Symbol FROM " + m_SqlTickerIDsTableName + " WHERE Symbol=@Symbol OR SymbolAlias=@Symbol"
                     Dim sqlComand As SqlClient.SqlCommand = New SqlClient.SqlCommand(SqlComString)
                     sqlComand.Parameters.AddWithValue("@Symbol", If(TickerSymbol, String.Empty))
